@@ -89,7 +89,7 @@ namespace DaldeTia.Axe
                 {
 					if (IsOnLine() == true) 
 					{
-						if (Process_Set(1, "OCO", value, out CrProperty) == true) 
+						if (Process_Set(1, "OCO", value, ref CrProperty) == true) 
 						{
 							MyOutputConfig = value;
 						}
@@ -103,7 +103,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "OCO", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "OCO", ref repProperty, ref CrProperty) == true)
                     {
                         MyOutputConfig = repProperty;
                     }
@@ -121,7 +121,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "SPE", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "SPE", ref repProperty, ref CrProperty) == true)
                     {
                         MySpeed = repProperty;
                     }
@@ -140,7 +140,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "CAP", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "CAP", ref repProperty, ref CrProperty) == true)
                     {
                         MyCapture = repProperty;
                     }
@@ -159,7 +159,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "CTE", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "CTE", ref repProperty, ref CrProperty) == true)
                     {
                         MyCpuTemperature = repProperty;
                     }
@@ -181,7 +181,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "ATI", value, out CrProperty) == true)
+                        if (Process_Set(1, "ATI", value, ref CrProperty) == true)
                         {
                             MyAccelerationTime = value;
                         }
@@ -195,7 +195,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "ATI", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "ATI", ref repProperty, ref CrProperty) == true)
                     {
                         MyAccelerationTime = repProperty;
                     }
@@ -216,7 +216,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "DTI", value, out CrProperty) == true)
+                        if (Process_Set(1, "DTI", value, ref CrProperty) == true)
                         {
                             MyDecelerationTime = value;
                         }
@@ -230,7 +230,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "DTI", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "DTI", ref repProperty, ref CrProperty) == true)
                     {
                         MyDecelerationTime = repProperty;
                     }
@@ -249,7 +249,7 @@ namespace DaldeTia.Axe
             {
                 if ( IsOnLine() == true )
                 {
-					if (Process_Get(2, StatusAxe.Detail.optimizecurrent, out repProperty, out CrProperty) == true) 
+					if (Process_Get(2, StatusAxe.Detail.optimizecurrent, ref repProperty, ref CrProperty) == true) 
 					{
 						MyOptimizedCurrent = ( MIAxe.OnOffOptions )Enum.Parse( typeof( MIAxe.OnOffOptions ), repProperty );
 					}
@@ -261,7 +261,7 @@ namespace DaldeTia.Axe
             {
                 if ( IsOnLine() == true )
                 {
-					if (Process_Set(2, "OCU", Enum.Format(typeof(MIAxe.OnOffOptions), value, "g"), out CrProperty) == true) 
+					if (Process_Set(2, "OCU", Enum.Format(typeof(MIAxe.OnOffOptions), value, "g"), ref CrProperty) == true) 
 					{
                         MyOptimizedCurrent = value;
                     }
@@ -280,7 +280,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(2, StatusAxe.Detail.scurve, out repProperty, out CrProperty) == true)
+                    if (Process_Get(2, StatusAxe.Detail.scurve, ref repProperty, ref CrProperty) == true)
                     {
                         MyScurve = (MIAxe.OnOffOptions)Enum.Parse(typeof(MIAxe.OnOffOptions), repProperty);
                     }
@@ -292,7 +292,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Set(2, "SCU", Enum.Format(typeof(MIAxe.OnOffOptions), value, "g"), out CrProperty) == true)
+                    if (Process_Set(2, "SCU", Enum.Format(typeof(MIAxe.OnOffOptions), value, "g"), ref CrProperty) == true)
                     {
                         MyScurve = value;
                     }
@@ -313,7 +313,7 @@ namespace DaldeTia.Axe
             {
                 if ( IsOnLine() == true )
                 {
-					if (Process_Get(2, StatusAxe.Detail.reference, out repProperty, out CrProperty) == true) 
+					if (Process_Get(2, StatusAxe.Detail.reference, ref repProperty, ref CrProperty) == true) 
 					{
 						MyReference = ( MIAxe.OnOffOptions )Enum.Parse( typeof( MIAxe.OnOffOptions ), repProperty );
 					}
@@ -325,7 +325,7 @@ namespace DaldeTia.Axe
             {
                 if ( IsOnLine() == true )
                 {
-					if (Process_Set(2, "REF", Enum.Format(typeof(MIAxe.OnOffOptions), value, "g"), out CrProperty) == true) 
+					if (Process_Set(2, "REF", Enum.Format(typeof(MIAxe.OnOffOptions), value, "g"), ref CrProperty) == true) 
 					{
                         MyReference = value;
                     }

@@ -257,7 +257,7 @@ namespace DaldeTia.Axe
                 {
                     // repProperty and CrProperty are shared members, and every property read
                     // overwrites them. Use them right after the call that fills them.
-                    if (Process_Get(1, "ICO", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "ICO", ref repProperty, ref CrProperty) == true)
                     {
                         MyInterpolCount = repProperty;
                     }
@@ -288,7 +288,7 @@ namespace DaldeTia.Axe
 						// While online, the cache changes only if the device accepts the write.
 						// After a failure the cache keeps the old value, so the getter stays
 						// consistent with the device.
-						if (Process_Set(1, "IFI", value, out CrProperty) == true) 
+						if (Process_Set(1, "IFI", value, ref CrProperty) == true) 
 						{
 							MyInterpolFifoSize = value;
 						}
@@ -304,7 +304,7 @@ namespace DaldeTia.Axe
                 // triggers one per shown property.
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "IFI", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "IFI", ref repProperty, ref CrProperty) == true)
                     {
                         MyInterpolFifoSize = repProperty;
                     }
@@ -329,7 +329,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "IMO", value, out CrProperty) == true)
+                        if (Process_Set(1, "IMO", value, ref CrProperty) == true)
                         {
                             MyInterpolMode = value;
                         }
@@ -343,7 +343,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "IMO", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "IMO", ref repProperty, ref CrProperty) == true)
                     {
                         MyInterpolMode = repProperty;
                     }
@@ -368,7 +368,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "ITI", value, out CrProperty) == true)
+                        if (Process_Set(1, "ITI", value, ref CrProperty) == true)
                         {
                             MyInterpolTime = value;
                         }
@@ -382,7 +382,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "ITI", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "ITI", ref repProperty, ref CrProperty) == true)
                     {
                         MyInterpolTime = repProperty;
                     }
@@ -407,7 +407,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "M1", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "M1", ref repProperty, ref CrProperty) == true)
                     {
                         MyM1 = repProperty;
                     }
@@ -423,7 +423,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "M1", value, out CrProperty) == true)
+                        if (Process_Set(1, "M1", value, ref CrProperty) == true)
                         {
                             MyM1 = value;
                         }
@@ -444,7 +444,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "M2", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "M2", ref repProperty, ref CrProperty) == true)
                     {
                         MyM2 = repProperty;
                     }
@@ -458,7 +458,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "M2", value, out CrProperty) == true)
+                        if (Process_Set(1, "M2", value, ref CrProperty) == true)
                         {
                             MyM2 = value;
                         }
@@ -479,7 +479,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "M3", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "M3", ref repProperty, ref CrProperty) == true)
                     {
                         MyM3 = repProperty;
                     }
@@ -493,7 +493,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "M3", value, out CrProperty) == true)
+                        if (Process_Set(1, "M3", value, ref CrProperty) == true)
                         {
                             MyM3 = value;
                         }
@@ -514,7 +514,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "M4", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "M4", ref repProperty, ref CrProperty) == true)
                     {
                         MyM4 = repProperty;
                     }
@@ -528,7 +528,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "M4", value, out CrProperty) == true)
+                        if (Process_Set(1, "M4", value, ref CrProperty) == true)
                         {
                             MyM4 = value;
                         }
@@ -549,7 +549,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "M5", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "M5", ref repProperty, ref CrProperty) == true)
                     {
                         MyM5 = repProperty;
                     }
@@ -563,7 +563,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "M5", value, out CrProperty) == true)
+                        if (Process_Set(1, "M5", value, ref CrProperty) == true)
                         {
                             MyM5 = value;
                         }
@@ -584,7 +584,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "M6", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "M6", ref repProperty, ref CrProperty) == true)
                     {
                         MyM6 = repProperty;
                     }
@@ -598,7 +598,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "M6", value, out CrProperty) == true)
+                        if (Process_Set(1, "M6", value, ref CrProperty) == true)
                         {
                             MyM6 = value;
                         }
@@ -621,7 +621,7 @@ namespace DaldeTia.Axe
                 Debug("get M7", true);
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "M7", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "M7", ref repProperty, ref CrProperty) == true)
                     {
                         MyM7 = repProperty;
                     }
@@ -637,7 +637,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "M7", value, out CrProperty) == true)
+                        if (Process_Set(1, "M7", value, ref CrProperty) == true)
                         {
                             MyM7 = value;
                         }
@@ -660,7 +660,7 @@ namespace DaldeTia.Axe
                 Debug("get M8", true);
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "M8", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "M8", ref repProperty, ref CrProperty) == true)
                     {
                         MyM8 = repProperty;
                     }
@@ -676,7 +676,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "M8", value, out CrProperty) == true)
+                        if (Process_Set(1, "M8", value, ref CrProperty) == true)
                         {
                             MyM8 = value;
                         }
@@ -702,7 +702,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V1", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V1", ref repProperty, ref CrProperty) == true)
                     {
                         MyV1 = repProperty;
                     }
@@ -717,7 +717,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V1", value, out CrProperty) == true)
+                        if (Process_Set(1, "V1", value, ref CrProperty) == true)
                         {
                             MyV1 = value;
                         }
@@ -738,7 +738,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V2", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V2", ref repProperty, ref CrProperty) == true)
                     {
                         MyV2 = repProperty;
                     }
@@ -752,7 +752,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V2", value, out CrProperty) == true)
+                        if (Process_Set(1, "V2", value, ref CrProperty) == true)
                         {
                             MyV2 = value;
                         }
@@ -773,7 +773,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V3", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V3", ref repProperty, ref CrProperty) == true)
                     {
                         MyV3 = repProperty;
                     }
@@ -787,7 +787,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V3", value, out CrProperty) == true)
+                        if (Process_Set(1, "V3", value, ref CrProperty) == true)
                         {
                             MyV3 = value;
                         }
@@ -808,7 +808,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V4", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V4", ref repProperty, ref CrProperty) == true)
                     {
                         MyV4 = repProperty;
                     }
@@ -822,7 +822,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V4", value, out CrProperty) == true)
+                        if (Process_Set(1, "V4", value, ref CrProperty) == true)
                         {
                             MyV4 = value;
                         }
@@ -843,7 +843,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V5", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V5", ref repProperty, ref CrProperty) == true)
                     {
                         MyV5 = repProperty;
                     }
@@ -857,7 +857,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V5", value, out CrProperty) == true)
+                        if (Process_Set(1, "V5", value, ref CrProperty) == true)
                         {
                             MyV5 = value;
                         }
@@ -878,7 +878,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V6", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V6", ref repProperty, ref CrProperty) == true)
                     {
                         MyV6 = repProperty;
                     }
@@ -892,7 +892,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V6", value, out CrProperty) == true)
+                        if (Process_Set(1, "V6", value, ref CrProperty) == true)
                         {
                             MyV6 = value;
                         }
@@ -913,7 +913,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V7", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V7", ref repProperty, ref CrProperty) == true)
                     {
                         MyV7 = repProperty;
                     }
@@ -927,7 +927,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V7", value, out CrProperty) == true)
+                        if (Process_Set(1, "V7", value, ref CrProperty) == true)
                         {
                             MyV7 = value;
                         }
@@ -948,7 +948,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V8", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V8", ref repProperty, ref CrProperty) == true)
                     {
                         MyV8 = repProperty;
                     }
@@ -962,7 +962,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V8", value, out CrProperty) == true)
+                        if (Process_Set(1, "V8", value, ref CrProperty) == true)
                         {
                             MyV8 = value;
                         }
@@ -983,7 +983,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V9", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V9", ref repProperty, ref CrProperty) == true)
                     {
                         MyV9 = repProperty;
                     }
@@ -997,7 +997,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V9", value, out CrProperty) == true)
+                        if (Process_Set(1, "V9", value, ref CrProperty) == true)
                         {
                             MyV9 = value;
                         }
@@ -1018,7 +1018,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V10", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V10", ref repProperty, ref CrProperty) == true)
                     {
                         MyV10 = repProperty;
                     }
@@ -1032,7 +1032,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V10", value, out CrProperty) == true)
+                        if (Process_Set(1, "V10", value, ref CrProperty) == true)
                         {
                             MyV10 = value;
                         }
@@ -1053,7 +1053,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V11", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V11", ref repProperty, ref CrProperty) == true)
                     {
                         MyV11 = repProperty;
                     }
@@ -1067,7 +1067,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V11", value, out CrProperty) == true)
+                        if (Process_Set(1, "V11", value, ref CrProperty) == true)
                         {
                             MyV11 = value;
                         }
@@ -1088,7 +1088,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V12", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V12", ref repProperty, ref CrProperty) == true)
                     {
                         MyV12 = repProperty;
                     }
@@ -1102,7 +1102,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V12", value, out CrProperty) == true)
+                        if (Process_Set(1, "V12", value, ref CrProperty) == true)
                         {
                             MyV12 = value;
                         }
@@ -1123,7 +1123,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V13", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V13", ref repProperty, ref CrProperty) == true)
                     {
                         MyV13 = repProperty;
                     }
@@ -1137,7 +1137,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V13", value, out CrProperty) == true)
+                        if (Process_Set(1, "V13", value, ref CrProperty) == true)
                         {
                             MyV13 = value;
                         }
@@ -1158,7 +1158,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V14", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V14", ref repProperty, ref CrProperty) == true)
                     {
                         MyV14 = repProperty;
                     }
@@ -1172,7 +1172,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V14", value, out CrProperty) == true)
+                        if (Process_Set(1, "V14", value, ref CrProperty) == true)
                         {
                             MyV14 = value;
                         }
@@ -1193,7 +1193,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V15", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V15", ref repProperty, ref CrProperty) == true)
                     {
                         MyV15 = repProperty;
                     }
@@ -1207,7 +1207,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V15", value, out CrProperty) == true)
+                        if (Process_Set(1, "V15", value, ref CrProperty) == true)
                         {
                             MyV15 = value;
                         }
@@ -1228,7 +1228,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V16", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V16", ref repProperty, ref CrProperty) == true)
                     {
                         MyV16 = repProperty;
                     }
@@ -1242,7 +1242,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V16", value, out CrProperty) == true)
+                        if (Process_Set(1, "V16", value, ref CrProperty) == true)
                         {
                             MyV16 = value;
                         }
@@ -1263,7 +1263,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V17", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V17", ref repProperty, ref CrProperty) == true)
                     {
                         MyV17 = repProperty;
                     }
@@ -1277,7 +1277,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V17", value, out CrProperty) == true)
+                        if (Process_Set(1, "V17", value, ref CrProperty) == true)
                         {
                             MyV17 = value;
                         }
@@ -1298,7 +1298,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V18", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V18", ref repProperty, ref CrProperty) == true)
                     {
                         MyV18 = repProperty;
                     }
@@ -1312,7 +1312,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V18", value, out CrProperty) == true)
+                        if (Process_Set(1, "V18", value, ref CrProperty) == true)
                         {
                             MyV18 = value;
                         }
@@ -1333,7 +1333,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V19", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V19", ref repProperty, ref CrProperty) == true)
                     {
                         MyV19 = repProperty;
                     }
@@ -1347,7 +1347,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V19", value, out CrProperty) == true)
+                        if (Process_Set(1, "V19", value, ref CrProperty) == true)
                         {
                             MyV19 = value;
                         }
@@ -1368,7 +1368,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V20", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V20", ref repProperty, ref CrProperty) == true)
                     {
                         MyV20 = repProperty;
                     }
@@ -1382,7 +1382,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V20", value, out CrProperty) == true)
+                        if (Process_Set(1, "V20", value, ref CrProperty) == true)
                         {
                             MyV20 = value;
                         }
@@ -1403,7 +1403,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V21", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V21", ref repProperty, ref CrProperty) == true)
                     {
                         MyV21 = repProperty;
                     }
@@ -1417,7 +1417,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V21", value, out CrProperty) == true)
+                        if (Process_Set(1, "V21", value, ref CrProperty) == true)
                         {
                             MyV21 = value;
                         }
@@ -1438,7 +1438,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V22", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V22", ref repProperty, ref CrProperty) == true)
                     {
                         MyV22 = repProperty;
                     }
@@ -1452,7 +1452,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V22", value, out CrProperty) == true)
+                        if (Process_Set(1, "V22", value, ref CrProperty) == true)
                         {
                             MyV22 = value;
                         }
@@ -1473,7 +1473,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V23", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V23", ref repProperty, ref CrProperty) == true)
                     {
                         MyV23 = repProperty;
                     }
@@ -1487,7 +1487,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V23", value, out CrProperty) == true)
+                        if (Process_Set(1, "V23", value, ref CrProperty) == true)
                         {
                             MyV23 = value;
                         }
@@ -1508,7 +1508,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V24", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V24", ref repProperty, ref CrProperty) == true)
                     {
                         MyV24 = repProperty;
                     }
@@ -1522,7 +1522,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V24", value, out CrProperty) == true)
+                        if (Process_Set(1, "V24", value, ref CrProperty) == true)
                         {
                             MyV24 = value;
                         }
@@ -1543,7 +1543,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V25", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V25", ref repProperty, ref CrProperty) == true)
                     {
                         MyV25 = repProperty;
                     }
@@ -1557,7 +1557,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V25", value, out CrProperty) == true)
+                        if (Process_Set(1, "V25", value, ref CrProperty) == true)
                         {
                             MyV25 = value;
                         }
@@ -1578,7 +1578,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V26", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V26", ref repProperty, ref CrProperty) == true)
                     {
                         MyV26 = repProperty;
                     }
@@ -1592,7 +1592,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V26", value, out CrProperty) == true)
+                        if (Process_Set(1, "V26", value, ref CrProperty) == true)
                         {
                             MyV26 = value;
                         }
@@ -1613,7 +1613,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V27", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V27", ref repProperty, ref CrProperty) == true)
                     {
                         MyV27 = repProperty;
                     }
@@ -1627,7 +1627,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V27", value, out CrProperty) == true)
+                        if (Process_Set(1, "V27", value, ref CrProperty) == true)
                         {
                             MyV27 = value;
                         }
@@ -1648,7 +1648,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V28", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V28", ref repProperty, ref CrProperty) == true)
                     {
                         MyV28 = repProperty;
                     }
@@ -1662,7 +1662,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V28", value, out CrProperty) == true)
+                        if (Process_Set(1, "V28", value, ref CrProperty) == true)
                         {
                             MyV28 = value;
                         }
@@ -1683,7 +1683,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V29", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V29", ref repProperty, ref CrProperty) == true)
                     {
                         MyV29 = repProperty;
                     }
@@ -1697,7 +1697,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V29", value, out CrProperty) == true)
+                        if (Process_Set(1, "V29", value, ref CrProperty) == true)
                         {
                             MyV29 = value;
                         }
@@ -1718,7 +1718,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V30", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V30", ref repProperty, ref CrProperty) == true)
                     {
                         MyV30 = repProperty;
                     }
@@ -1732,7 +1732,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V30", value, out CrProperty) == true)
+                        if (Process_Set(1, "V30", value, ref CrProperty) == true)
                         {
                             MyV30 = value;
                         }
@@ -1753,7 +1753,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V31", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V31", ref repProperty, ref CrProperty) == true)
                     {
                         MyV31 = repProperty;
                     }
@@ -1767,7 +1767,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V31", value, out CrProperty) == true)
+                        if (Process_Set(1, "V31", value, ref CrProperty) == true)
                         {
                             MyV31 = value;
                         }
@@ -1792,7 +1792,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "V32", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "V32", ref repProperty, ref CrProperty) == true)
                     {
                         MyV32 = repProperty;
                     }
@@ -1806,7 +1806,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "V32", value, out CrProperty) == true)
+                        if (Process_Set(1, "V32", value, ref CrProperty) == true)
                         {
                             MyV32 = value;
                         }
@@ -1833,7 +1833,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "T1", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "T1", ref repProperty, ref CrProperty) == true)
                     {
                         MyTimer_1 = repProperty;
                     }
@@ -1848,7 +1848,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "T1", value, out CrProperty) == true)
+                        if (Process_Set(1, "T1", value, ref CrProperty) == true)
                         {
                             MyTimer_1 = value;
                         }
@@ -1869,7 +1869,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "T2", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "T2", ref repProperty, ref CrProperty) == true)
                     {
                         MyTimer_2 = repProperty;
                     }
@@ -1883,7 +1883,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "T2", value, out CrProperty) == true)
+                        if (Process_Set(1, "T2", value, ref CrProperty) == true)
                         {
                             MyTimer_2 = value;
                         }
@@ -1904,7 +1904,7 @@ namespace DaldeTia.Axe
             {
                 if (IsOnLine() == true)
                 {
-                    if (Process_Get(1, "T3", out repProperty, out CrProperty) == true)
+                    if (Process_Get(1, "T3", ref repProperty, ref CrProperty) == true)
                     {
                         MyTimer_3 = repProperty;
                     }
@@ -1918,7 +1918,7 @@ namespace DaldeTia.Axe
                 {
                     if (IsOnLine() == true)
                     {
-                        if (Process_Set(1, "T3", value, out CrProperty) == true)
+                        if (Process_Set(1, "T3", value, ref CrProperty) == true)
                         {
                             MyTimer_3 = value;
                         }

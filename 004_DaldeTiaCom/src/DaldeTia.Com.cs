@@ -232,8 +232,9 @@ namespace DaldeTia.Com
 
 			listAdrIP.Clear();
 
-			// commande diffusee
-			IPEndPoint iep = new IPEndPoint(IPAddress.Parse("255.255.255.255"), broadcastPort);
+			// commande diffusee, a l'adresse que donne DALDETIA_ETH_DISCOVERY quand elle est posee
+			string adrDiffusion = Environment.GetEnvironmentVariable("DALDETIA_ETH_DISCOVERY");
+			IPEndPoint iep = new IPEndPoint(IPAddress.Parse(adrDiffusion ?? "255.255.255.255"), broadcastPort);
 			byte[] sendbuf = new Byte[9];
 			sendbuf[0]=0x10;
 			byte[] data = sendbuf;

@@ -2590,6 +2590,30 @@ namespace DaldeTia.Com
             }
             return ret;
         }
+        private string[] Get_Config()
+        {
+            string[] ret = new string[listConfig.Count];
+            int index = 0;
+            foreach (configClass config in listConfig)
+            {
+                ret[index] = config.adresse.ToString();
+                if (config.path != null) ret[index] = ret[index] + " " + config.path;
+                if (config.baudrate != null) ret[index] = ret[index] + " " + config.baudrate;
+                if (config.protocole != null) ret[index] = ret[index] + " " + config.protocole;
+                if (config.type != null) ret[index] = ret[index] + " " + config.type;
+                index++;
+            }
+            return ret;
+        }
+        private string[] Get_Modules_Installed()
+        {
+            List<string> ret = new List<string>();
+            foreach (moduleClass module in listModules)
+            {
+                if (module.pipe != null) ret.Add(module.adresse.ToString() + " " + Get_Infos_Pipe(module.pipe) + " " + module.type);
+            }
+            return ret.ToArray();
+        }
         private portAdresseClass Ges_PortAdresse_Line(string line)
         {
             portAdresseClass portAdresse;
