@@ -27,7 +27,6 @@ Partial Class Form1
         Me.BP_Start = New System.Windows.Forms.Button()
         Me.BMac1 = New DaldeTia.Axe.BMac(Me.components)
         Me.BP_Stop = New System.Windows.Forms.Button()
-        CType(Me.BMac1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'MiCom1
@@ -52,13 +51,12 @@ Partial Class Form1
         'BMac1
         '
         Me.BMac1._Dialog = Me.MiCom1
-        Me.BMac1._unaxe = Nothing
-        Me.BMac1.Adress = 0
+        Me.BMac1.Address = 0
         Me.BMac1.DesignName = "BMac1 [DaldeTia.Axe.BMac]"
         Me.BMac1.Label = Nothing
-        Me.BMac1.MoveOn = "+0"
-        Me.BMac1.MoveSpeed = "+0"
-        Me.BMac1.MoveTo = "+0"
+        Me.BMac1.Move_On = "+0"
+        Me.BMac1.Move_Speed = "+0"
+        Me.BMac1.Move_To = "+0"
         Me.BMac1.Type = "BMAC"
         '
         'BP_Stop
@@ -79,7 +77,6 @@ Partial Class Form1
         Me.Controls.Add(Me.BP_Start)
         Me.Name = "Form1"
         Me.Text = "Form1"
-        CType(Me.BMac1, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub

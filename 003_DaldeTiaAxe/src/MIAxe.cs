@@ -2038,6 +2038,10 @@ namespace DaldeTia.Axe
 								break ;
 
 
+							case StatusAxe.Detail.brake:
+								_retour = InternalStatus.Brake ;
+								break ;
+
 							case StatusAxe.Detail.closeloop:
 								_retour = InternalStatus.CloseLoop ;
 								break ;

@@ -21,7 +21,7 @@ namespace DaldeTia.Axe
             // Resource managers are recreated on every attribute construction and shared through
             // static fields.
             rm_fr = new ResourceManager("DaldeTia.Axe.Resources.Fr.DataFr", Assembly.GetExecutingAssembly());
-            rm_en = new ResourceManager("DaldeTia.Axe.Resources.En.DataEn", Assembly.GetExecutingAssembly());
+            rm_en = new ResourceManager("DaldeTia.Axe.Resources.En.DataEng", Assembly.GetExecutingAssembly());
             DescriptionValue = Localize(text);
         }
 

@@ -741,6 +741,7 @@ namespace DaldeTia.Axe
 		{
 			string zero="+0";
 			MyM1=zero;MyM2=zero;MyM3=zero;MyM4=zero;MyV1=zero;MyV2=zero;MyV3=zero;MyV4=zero;
+			MyHighSpeed="+60000";MyLowSpeed="+6000";
 			MyRampingTime = "1000";
 			MyTorqueRatio="50";
 			MyLowTorque="20";

@@ -1519,8 +1519,8 @@ namespace DaldeTia.Com
                     adrBase = adrBase & 0x0000007F;
                     if (hdrv != N_DRIVER_CAN) adrBase = adrBase & 0x0000003F;
 
-                    // transaction de base
-                    cr = _Dialogue(hdrv, handle, type + adrBase.ToString("D2") + commande, ref reponse, ref status);
+                    // transaction de base (an F30xx takes no address, as in its "R00" probe)
+                    cr = _Dialogue(hdrv, handle, type + (listModules[indexConfig].type == "F30xx" ? "" : adrBase.ToString("D2")) + commande, ref reponse, ref status);
 
                     // faille du pipe ?
                     if ((cr != 0x005A) && (cr != 0x005B) && (cr != 0x00C9) && (cr != 0x001F)) break;
@@ -2928,13 +2928,12 @@ namespace DaldeTia.Com
                     {
                         string[] strings;
                         strings = reponse.Split(tiret, StringSplitOptions.RemoveEmptyEntries);
-                        // strings[6] is out of range for a six-element array; the throw is
-                        // swallowed, so field is never taken from the reply here.
+                        // The last of the six fields is the address the module answers to.
                         if (strings.Length == 6)
                         {
                             try
                             {
-                                adresseModule = int.Parse(strings[6]);
+                                adresseModule = int.Parse(strings[5]);
                             }
                             catch { }
                         }
@@ -3073,7 +3072,7 @@ namespace DaldeTia.Com
                                         {
                                             try
                                             {
-                                                field = int.Parse(strings[6]);
+                                                field = int.Parse(strings[5]);
                                             }
                                             catch { }
                                         }
@@ -3145,7 +3144,7 @@ namespace DaldeTia.Com
                                 {
                                     try
                                     {
-                                        field = int.Parse(strings[6]);
+                                        field = int.Parse(strings[5]);
                                     }
                                     catch { }
                                 }
@@ -3238,7 +3237,7 @@ namespace DaldeTia.Com
                                                 {
                                                     try
                                                     {
-                                                        field = int.Parse(strings[6]);
+                                                        field = int.Parse(strings[5]);
                                                     }
                                                     catch { }
                                                 }
@@ -3337,7 +3336,7 @@ namespace DaldeTia.Com
                                             {
                                                 try
                                                 {
-                                                    field = int.Parse(strings[6]);
+                                                    field = int.Parse(strings[5]);
                                                 }
                                                 catch { }
                                             }

@@ -37,7 +37,7 @@ Public Class Form1
         ' wait the stop to be done
         Thread.Sleep(1000)
         ' disable supply
-        MyBMAC.Power = DaldeTia.Axe.MIAxe.OnOffOptions.Disabled
+        MyBMAC.Power = DaldeTia.Axe.MIAxe.OnOffOptions.OFF
 
     End Sub
 
