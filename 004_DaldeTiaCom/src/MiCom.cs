@@ -1519,8 +1519,8 @@ namespace DaldeTia.Com
                     adrBase = adrBase & 0x0000007F;
                     if (hdrv != N_DRIVER_CAN) adrBase = adrBase & 0x0000003F;
 
-                    // transaction de base (an F30xx takes no address, as in its "R00" probe)
-                    cr = _Dialogue(hdrv, handle, type + (listModules[indexConfig].type == "F30xx" ? "" : adrBase.ToString("D2")) + commande, ref reponse, ref status);
+                    // transaction de base
+                    cr = _Dialogue(hdrv, handle, type + adrBase.ToString("D2") + commande, ref reponse, ref status);
 
                     // faille du pipe ?
                     if ((cr != 0x005A) && (cr != 0x005B) && (cr != 0x00C9) && (cr != 0x001F)) break;

@@ -144,7 +144,7 @@ namespace DriveStandIn
 				+ reply + (sum & 0xFF).ToString("X2") + (char)ETX + (char)XON);
 		}
 
-		// every module is asked; a reply with data wins over an empty one (a command to all)
+		// every module is asked; a reply with data wins over an empty one (a command to all) or a refusal
 		string Ask(string command, bool console)
 		{
 			string reply = null;
@@ -152,7 +152,7 @@ namespace DriveStandIn
 				foreach (Module m in modules)
 				{
 					string r = m.Answer(command.ToUpperInvariant(), console);
-					if (r != null && (reply == null || reply == "")) reply = r;
+					if (r != null && (reply == null || reply == "" || reply == Module.Refused)) reply = r;
 				}
 			return reply;
 		}
