@@ -1,5 +1,3 @@
-Imports DaldeTia.Com
-
 ''' <summary>
 ''' Each program's Form1 made and its Load run to the end as the designer sets it: COM only, so
 ''' no drive is found here.

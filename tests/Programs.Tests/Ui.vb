@@ -1,9 +1,3 @@
-Imports System.Reflection
-Imports System.Threading
-Imports DaldeTia.Axe
-Imports DaldeTia.Com
-Imports DriveStandIn
-
 ' the drive tests share the stand-in drive's fixed ports
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -34,7 +28,7 @@ Friend Module Ui
 		Return f.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f, Nothing)
 	End Function
 
-	Friend Function Ctl(f As Form, name As String) As Object
+	Friend Function Ctl(f As Form, name As String) As Control
 		Return f.Controls.Find(name, True)(0)
 	End Function
 
@@ -42,7 +36,7 @@ Friend Module Ui
 	' Returns the captions of the boxes closed.
 	Friend Function Show(f As Form) As List(Of String)
 		Dim boxes As New List(Of String)
-		Dim closer As New Timer With {.Interval = 300}
+		Dim closer As New System.Windows.Forms.Timer With {.Interval = 300}
 		AddHandler closer.Tick, Sub()
 									For Each box As Form In Application.OpenForms.Cast(Of Form).ToArray()
 										If box IsNot f AndAlso box.Modal Then
