@@ -127,6 +127,7 @@ namespace MonMiCom
 			if (!MonMenu.f_english) return;
 			this.Text = "Advanced options";
 			checkBoxTypes.Text = "modules types selection enabled";
+			groupBoxLogging.Text = "logging mode";
 			checkBoxLoggComponent.Text = "component using";
 			radioButtonOff.Text = "no communication logging";
 			radioButtonAll.Text = "all communications";
