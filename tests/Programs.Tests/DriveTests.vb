@@ -31,6 +31,37 @@ Public Class DriveTests
 			End Sub)
 	End Sub
 
+	' the editor service of a PropertyGrid, as the user answering the move box with a value
+	Private Class MoveBox
+		Implements IServiceProvider, System.Windows.Forms.Design.IWindowsFormsEditorService
+		Public Function GetService(t As Type) As Object Implements IServiceProvider.GetService
+			Return Me
+		End Function
+		Public Function ShowDialog(box As Form) As DialogResult Implements System.Windows.Forms.Design.IWindowsFormsEditorService.ShowDialog
+			box.Controls.OfType(Of TextBox)().First().Text = "1500"
+			Return DialogResult.OK
+		End Function
+		Public Sub CloseDropDown() Implements System.Windows.Forms.Design.IWindowsFormsEditorService.CloseDropDown
+		End Sub
+		Public Sub DropDownControl(c As Control) Implements System.Windows.Forms.Design.IWindowsFormsEditorService.DropDownControl
+		End Sub
+	End Class
+
+	<Fact>
+	Public Sub ObjectExplorer_Move_Speed_row_edits_and_starts_the_move()
+		Run(Sub()
+				Using d = Drive(), f As New Object_Explorer.Form1()
+					ToEth(Part(f, "MiCOM"))
+					Show(f)
+					Dim axe As Object = CType(Ctl(f, "PropertyGrid1"), PropertyGrid).SelectedObject
+					Dim row = System.ComponentModel.TypeDescriptor.GetProperties(axe)("MoveSpeed_pv")
+					Dim editor = CType(row.GetEditor(GetType(System.Drawing.Design.UITypeEditor)), System.Drawing.Design.UITypeEditor)
+					row.SetValue(axe, editor.EditValue(Nothing, New MoveBox(), row.GetValue(axe)))
+					Assert.Equal("+1500", Reader().Profile_Speed)
+				End Using
+			End Sub)
+	End Sub
+
 	<Fact>
 	Public Sub BelriVik_Start_sends_the_speed_and_Stop_halts()
 		Run(Sub()
