@@ -573,7 +573,7 @@ namespace DaldeTia.Axe
             int count_ignore = 0;
 
             TheRef = TypeDescriptor.GetProperties(this, attributes, true);
-            ListeMN = new PropertyDescriptorCollection(null);
+            PropertyDescriptorCollection ListeFiltre = new PropertyDescriptorCollection(null);
 
 
             foreach (PropertyDescriptor MaPropDesc in TheRef)
@@ -586,20 +586,19 @@ namespace DaldeTia.Axe
                 }
                 else
                 {
-                    ListeMN.Add(MaPropDesc);
+                    ListeFiltre.Add(MaPropDesc);
                 }
 
 
             }
 
-            return ListeMN;
+            return ListeFiltre;
         }
 
         //*******************************************************
         public PropertyDescriptorCollection GetProperties()
         {
-            // Built once and cached; after that the same collection is returned even if
-            // GetProperties(attributes) replaced it.
+            // Built once and cached; GetProperties(attributes) builds its own collection.
             if (ListeMN == null)
             {
 
@@ -2210,8 +2209,7 @@ namespace DaldeTia.Axe
             string[] listeAd = drvMi.configModules;
             int num_ad;
             int inc = 0;
-            // The table is sized for every configured entry, but only entries that parse as
-            // integers are filled; the tail stays 0, so address 0 can look taken.
+            // Only entries that parse as integers are kept; the table is cut to those.
             int[] table = new int[listeAd.Length];
 
             foreach (string str_ad in listeAd)
@@ -2222,6 +2220,7 @@ namespace DaldeTia.Axe
                     inc++;
                     }
                 }
+            Array.Resize(ref table, inc);
             return(table);
             }
 

@@ -853,7 +853,7 @@ namespace DaldeTia.Axe
             }
             set
             {
-                if (CheckForValue("xxx", value) == true)
+                if (CheckForValue("MVx", value) == true)
                 {
                     if (IsOnLine() == true)
                     {
@@ -1063,7 +1063,7 @@ namespace DaldeTia.Axe
             }
             set
             {
-                if (CheckForValue("V11", value) == true)
+                if (CheckForValue("MVx", value) == true)
                 {
                     if (IsOnLine() == true)
                     {
@@ -1098,7 +1098,7 @@ namespace DaldeTia.Axe
             }
             set
             {
-                if (CheckForValue("V12", value) == true)
+                if (CheckForValue("MVx", value) == true)
                 {
                     if (IsOnLine() == true)
                     {
@@ -1308,7 +1308,7 @@ namespace DaldeTia.Axe
             }
             set
             {
-                if (CheckForValue("V18", value) == true)
+                if (CheckForValue("MVx", value) == true)
                 {
                     if (IsOnLine() == true)
                     {
@@ -1343,7 +1343,7 @@ namespace DaldeTia.Axe
             }
             set
             {
-                if (CheckForValue("V19", value) == true)
+                if (CheckForValue("MVx", value) == true)
                 {
                     if (IsOnLine() == true)
                     {
@@ -1914,7 +1914,7 @@ namespace DaldeTia.Axe
             }
             set
             {
-                if (CheckForValue("MVx", value) == true)
+                if (CheckForValue("Tn", value) == true)
                 {
                     if (IsOnLine() == true)
                     {

@@ -153,7 +153,7 @@ namespace DaldeTia.Com
 		{
 			// InstanceID values are handed out in order starting at 0 and are not reused.
 			InstanceID = NextInstanceID++;
-			ClassInstanceCount++;
+			System.Threading.Interlocked.Increment(ref ClassInstanceCount);
 		}
 
 		//---------------------------------------------------------
@@ -165,7 +165,7 @@ namespace DaldeTia.Com
 			// The finalizer closes every TCP link this instance still holds and lowers the shared
 			// instance count.
 			CloseAll();
-			ClassInstanceCount--;
+			System.Threading.Interlocked.Decrement(ref ClassInstanceCount);
 		}
 
 		public static long InstanceCount
@@ -276,6 +276,7 @@ namespace DaldeTia.Com
             {
                 // Any socket error discards the partial list, so discovery returns either all
                 // devices found or none.
+                udpc.Close();
                 listAdrIP.Clear();
             }
 
@@ -301,9 +302,9 @@ namespace DaldeTia.Com
 			if(i<=0) return -1;
 
 			pipeClass pipe = new pipeClass();
-			pipe.tcp = new TcpClient();
 			pipe.adrIP = path.Substring(0,i);
 			pipe.port=Convert.ToInt16(path.Substring(i+1));
+			pipe.tcp = new TcpClient();
 
 			try
 			{
@@ -803,7 +804,16 @@ namespace DaldeTia.Com
 			sendbuf[0]=0x10;
 			byte[] data = sendbuf;
 			UdpClient udpc = new UdpClient();
-			udpc.Send(data, data.Length, iep);
+			try
+			{
+				udpc.Send(data, data.Length, iep);
+			}
+			catch
+			{
+				// A device that can't be reached counts as one that does not answer.
+				udpc.Close();
+				return false;
+			}
 
 			status = true;
 			dt1=DateTime.Now;

@@ -33,7 +33,7 @@ namespace DaldeTia.Com
 		public DrvMiCan()
 		{
 			InstanceID = NextInstanceID++;
-			ClassInstanceCount++;
+			System.Threading.Interlocked.Increment(ref ClassInstanceCount);
 			for (int i = 0; i < 256; i++)
 			{
 				fCom[i] = false;
@@ -49,7 +49,7 @@ namespace DaldeTia.Com
 			{
 				Close (i);
 			}
-			ClassInstanceCount--;
+			System.Threading.Interlocked.Decrement(ref ClassInstanceCount);
 		}
 
 		public static long InstanceCount

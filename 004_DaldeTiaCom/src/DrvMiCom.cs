@@ -57,7 +57,7 @@ namespace DaldeTia.Com
     {
       // Chaque nouvelle instance a son propre ID
       InstanceID = NextInstanceID++;
-      ClassInstanceCount++;
+      System.Threading.Interlocked.Increment(ref ClassInstanceCount);
 
       // On retient la version du runtime utilis par l'assembly qui appel la DLL
       runtimeVersion = System.Environment.Version.Major;
@@ -71,7 +71,7 @@ namespace DaldeTia.Com
       // ferme toutes les paires conserves dans listPipes
       // sous peine d'erreur si lobjet SerialPort, m'me non ferm,  est collect
       CloseAll();
-      ClassInstanceCount--;
+      System.Threading.Interlocked.Decrement(ref ClassInstanceCount);
     }
 
     /// <summary>

@@ -58,7 +58,7 @@ namespace DaldeTia.Com
 		public DrvMiUsb()
 		{
 			InstanceID = NextInstanceID++;
-			ClassInstanceCount++;
+			Interlocked.Increment(ref ClassInstanceCount);
 		}
 
 		/// <summary>
@@ -67,7 +67,7 @@ namespace DaldeTia.Com
 		~DrvMiUsb()
 		{
 			CloseAll();
-			ClassInstanceCount--;
+			Interlocked.Decrement(ref ClassInstanceCount);
 		}
 
 		public static long InstanceCount
@@ -678,6 +678,7 @@ namespace DaldeTia.Com
 											}
 											else // Sinon on continue le chargement du buffer
 											{
+												if (j == rx_buffer.Length) Array.Resize (ref rx_buffer, j * 2);
 												rx_buffer[j++] = c;
 											}
 											break;
@@ -979,6 +980,7 @@ namespace DaldeTia.Com
 											}
 											else // Sinon on continue le chargement du buffer
 											{
+												if (j == rx_buffer.Length) Array.Resize (ref rx_buffer, j * 2);
 												rx_buffer[j++] = c;
 											}
 											break;
@@ -1005,9 +1007,10 @@ namespace DaldeTia.Com
 				return 0x1F;
 			}
 
-			// Pending reads are cancelled before the buffer and OVERLAPPED memory are freed,
-			// because overlapped I/O may still write into them.
+			// Pending reads are cancelled, and their end awaited, before the buffer and
+			// OVERLAPPED memory are freed, because overlapped I/O may still write into them.
 			FileIO.CancelIo (hPipe);
+			FileIO.GetOverlappedResult (hPipe, lpInBuffer_MARSHAL_PTR, ref NbByteWrite, true);
 				
 			Marshal.FreeHGlobal (lpInBuffer);
 			Marshal.FreeHGlobal (lpInBuffer_MARSHAL_PTR);

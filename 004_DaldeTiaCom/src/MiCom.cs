@@ -1460,9 +1460,6 @@ namespace DaldeTia.Com
                                 adrBase = -module.pipe.adrBase;
                                 break;
                             }
-                            // The index into listModules is also used to index listConfig, so the
-                            // two lists must stay in the same order and have the same length.
-                            cmd = listConfig[indexConfig].path;
                             break;
                         }
                         indexConfig++;
@@ -1471,8 +1468,10 @@ namespace DaldeTia.Com
                     {
                         indexConfig = 0;
                         // When no handle was found, the module is re-registered from its stored
-                        // path. An unknown module therefore gets an empty config string, and the
-                        // second scan picks up any pipe that registration found.
+                        // config line. An unknown module therefore gets an empty config string, and
+                        // the second scan picks up any pipe that registration found.
+                        cmd = "";
+                        _GetModule(adresse, ref cmd);
                         _SetModule(adresse, cmd);
                         foreach (moduleClass module in listModules)
                         {
@@ -2369,7 +2368,7 @@ namespace DaldeTia.Com
         /// <summary>
         /// Strips a leading /word/ prefix. MAC23 and MAC34 give types 1 and 2; logging keywords
         /// change the logging flags and return 0; any other word leaves the command unchanged. A
-        /// command that is empty after trimming would throw on cmd[0].
+        /// command that is empty after trimming is returned empty, for the driver to refuse.
         /// </summary>
         private int GesPrefixe(ref string cmd)
         {
@@ -2377,7 +2376,7 @@ namespace DaldeTia.Com
             int type = 0;
 
             cmd = cmd.Trim();
-            if (cmd[0] == '/')
+            if (cmd.StartsWith("/"))
             {
                 int index = cmd.IndexOf('/', 1);
                 while (index >= 0)
@@ -3988,9 +3987,8 @@ namespace DaldeTia.Com
             {
                 for (int i = 2; i < p.cde.Length; i++)
                 {
-                    // i is increased twice per pass, so only every other character after the
-                    // second one is checked.
-                    car = p.cde[i++];
+                    // The first character after the second one that is not a blank decides.
+                    car = p.cde[i];
                     if (car != ' ' && car != '\x09')
                     {
                         if (car < '0' || car > '2') break;
@@ -5589,7 +5587,7 @@ namespace DaldeTia.Com
 
         /// <summary>
         /// Normalises a numeric argument to decimal. With f_settingVariable the text must start
-        /// with '='. A leading 'B' or 'H' is parsed as hex in both cases; empty or invalid text
+        /// with '='. A leading 'B' is parsed as binary and 'H' as hex; empty or invalid text
         /// gives null.
         /// </summary>
         private string GesArg(string valStr, bool f_settingVariable)
@@ -5610,7 +5608,7 @@ namespace DaldeTia.Com
                 switch (car)
                 {
                     case 'B':
-                        int valBin = int.Parse(valStr.Substring(1), System.Globalization.NumberStyles.AllowHexSpecifier);
+                        int valBin = Convert.ToInt32(valStr.Substring(1), 2);
                         valStr = valBin.ToString();
                         break;
                     case 'H':

@@ -62,6 +62,7 @@ namespace MonMiCom
         readonly string[] BAUDRATES = new string[] {"38400", "115200", "19200", "9600"};
 
         bool f_detected;
+        string adrConfig;                                      // textBoxAdr.Text, lu par le thread
         int adrDeb, adrFin;
 
         // textes qui peuvent être modifiés 
@@ -374,14 +375,15 @@ namespace MonMiCom
 
             GesProgressBar(1);
 
-            // The inputs stay locked while the thread runs, because it reads textBoxAdr.Text and
-            // baudrate.
+            // The inputs stay locked while the thread runs, because it reads adrConfig, copied
+            // here from textBoxAdr.Text, and baudrate.
             groupBoxParamCom.Enabled = false;
             groupBoxParamConfiguration.Enabled = false;
 
             // The flag is reset before each start so an earlier stop request does not end the new
             // run at once.
             f_stopThread = false;
+            adrConfig = textBoxAdr.Text;
             t = new Thread(new ThreadStart(ThreadConfiguration));
             t.Start();
             }
@@ -415,14 +417,14 @@ namespace MonMiCom
               {
               f_detected = true;
               // configure l'adresse
-              npage = miCom.DialogueModule(ad, "sad " + textBoxAdr.Text.Trim(), ref rep, ref timeout);
+              npage = miCom.DialogueModule(ad, "sad " + adrConfig.Trim(), ref rep, ref timeout);
               if (npage != 0)
                 {
-                MessageBox.Show(textBoxAdr.Text, str_adr_config_failure);
+                MessageBox.Show(adrConfig, str_adr_config_failure);
                 break;
                 }
               // configure le baudrate
-              npage = miCom.DialogueModule(int.Parse(textBoxAdr.Text), "sba " + baudrate, ref rep, ref timeout);
+              npage = miCom.DialogueModule(int.Parse(adrConfig), "sba " + baudrate, ref rep, ref timeout);
               if (npage == 0)
                 {
                 // fonctionne ?
@@ -430,7 +432,7 @@ namespace MonMiCom
                 }
               else
                 {
-                MessageBox.Show(textBoxBaud.Text, str_baud_config_failure);
+                MessageBox.Show(baudrate, str_baud_config_failure);
                 break;
                 }
               }

@@ -1216,10 +1216,9 @@ namespace MonMiCom
                     if (string.Compare(fi.Name, 0, s_key, 0, 10, true) == 0)
                     {
                         index = fi.Name.IndexOf('_', 10);
-                        // A file with the right prefix but no later underscore ends the scan of
-                        // this folder. Files after it in the folder are not checked.
+                        // A file with the right prefix but no later underscore is skipped.
                         if (index < 0)
-                            break;
+                            continue;
                         if (string.Compare(fi.Name, index + 1, str_helpfile_name_1, 0, 5, true) == 0)
                         {
                             name = fi.Name;
@@ -1250,7 +1249,7 @@ namespace MonMiCom
                         {
                             index = fi.Name.IndexOf('_', 10);
                             if (index < 0)
-                                break;
+                                continue;
                             if (string.Compare(fi.Name, index + 1, str_helpfile_name_2, 0, 5, true) == 0)
                             {
                                 name = fi.Name;

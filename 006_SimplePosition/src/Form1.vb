@@ -18,6 +18,7 @@ Public Class Form1
         MiCOM.StartVisualComponentsRefresh()
 
         MyBMAC.Accel_Time = UpDownACCEL.Value.ToString
+        MyBMAC.Decel_Time = MyBMAC.Accel_Time
         MyBMAC.High_Speed = "10000"
         MyBMAC.Position = "0"
 

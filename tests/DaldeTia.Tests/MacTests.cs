@@ -67,6 +67,8 @@ namespace DaldeTia.Tests
 			{
 				Assert.Equal("", Say(m, 6, "MOVE_TO -2500"));
 				Assert.Equal("#POS=-2500", Say(m, 6, "READ #POS"));
+				Assert.Equal("", Say(m, 6, "MOVE_TO B1010"));
+				Assert.Equal("#POS=10", Say(m, 6, "READ #POS"));
 				Assert.Equal("", Say(m, 6, "HALT"));
 				Assert.Equal("", Say(m, 6, "STOP"));
 			}

@@ -69,6 +69,9 @@ namespace DaldeTia.Tests
 				Assert.Equal(0, m.SetModule(5, "com03 38400 con f3010"));
 				Assert.Equal(0, m.GetModule(5, ref rep));
 				Assert.Equal("COM3 38400 CON F3010", rep);
+				// Offline, a dialogue re-registers the module from its whole stored line.
+				m.DialogueModule(5, "VER", ref rep, false);
+				Assert.Equal(new[] { "5 COM3 38400 CON F3010" }, m.configModules);
 				Assert.Equal(0, m.SetModule(2, "BMAC"));
 				Assert.Equal(0, m.SetModule(5, "USB"));
 				Assert.Equal(new[] { "2 BMAC", "5 USB" }, m.configModules);
