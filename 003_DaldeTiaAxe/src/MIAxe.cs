@@ -416,11 +416,11 @@ namespace DaldeTia.Axe
 		// **************************************          
 		protected override void Dispose (bool disposing) 
 		{
-			// Runs on every Dispose call, including finalization, so the address is freed even
-			// without an explicit disposing call.
-			MyPseudoDestructor();            
+			// The address is freed on an explicit Dispose only: at finalization the communication
+			// component may already be finalized, and it must not be called from that thread.
 			if (disposing)
 			{
+				MyPseudoDestructor();            
 				if (components != null)
 				{
 					components.Dispose ();
@@ -2554,8 +2554,10 @@ namespace DaldeTia.Axe
 
 			public override StandardValuesCollection GetStandardValues(System.ComponentModel.ITypeDescriptorContext context)
 				{
-				// The list is built once per converter instance; communication components added
-				// later do not appear.
+				// The converter is shared, and communication components may be added after the
+				// first opening, so the list is built again at each call.
+				LaListe = new ArrayList();
+				IsListeBuild = false;
 				if (!IsListeBuild)
 					{
 					LaListe.Add("(none)");

@@ -257,6 +257,12 @@ namespace MonMiCom
                 MessageBox.Show(adrOrigine, str_adr_origine_error);
                 f_error = false;
                 }
+            // An address outside 0..0x3F is refused as KeyDown and Leave mark it, not probed.
+            if (f_error && (adrDeb < 0 || adrDeb > 0x3F))
+                {
+                MessageBox.Show(adrOrigine, str_adr_origine_error);
+                f_error = false;
+                }
             // The loop bounds become a single address when an original address is given.
             adrFin = adrDeb;
             }
