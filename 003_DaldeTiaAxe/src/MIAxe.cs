@@ -2540,8 +2540,6 @@ namespace DaldeTia.Axe
 //*********************************************
 		internal class Com_Converter : StringConverter
 		{
-			ArrayList LaListe = new ArrayList();
-			bool IsListeBuild = false ;
 			public override bool GetStandardValuesSupported(System.ComponentModel.ITypeDescriptorContext context)
 				{
 					return(true);
@@ -2556,22 +2554,17 @@ namespace DaldeTia.Axe
 				{
 				// The converter is shared, and communication components may be added after the
 				// first opening, so the list is built again at each call.
-				LaListe = new ArrayList();
-				IsListeBuild = false;
-				if (!IsListeBuild)
-					{
-					LaListe.Add("(none)");
+				ArrayList LaListe = new ArrayList();
+				LaListe.Add("(none)");
 
-					foreach( System.ComponentModel.Component EachComponent in context.Container.Components)
-					{
-						// only communication components
-						if (EachComponent.GetType().FullName.Contains("DaldeTia.Com"))
-						  {
-							LaListe.Add(((DaldeTia.Com.MiCom) EachComponent).DesignName);
-						  }
-					}
-						IsListeBuild = true ;
-					}
+				foreach( System.ComponentModel.Component EachComponent in context.Container.Components)
+				{
+					// only communication components
+					if (EachComponent.GetType().FullName.Contains("DaldeTia.Com"))
+					  {
+						LaListe.Add(((DaldeTia.Com.MiCom) EachComponent).DesignName);
+					  }
+				}
 				return(new StandardValuesCollection(LaListe));
 				}
 
