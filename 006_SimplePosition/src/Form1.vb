@@ -50,7 +50,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub TrackBar1_Scroll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrackBarPOS.Scroll
+    Private Sub TrackBarPOS_Scroll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrackBarPOS.Scroll
 
         ' The slider runs from -10 to its default maximum of 10, so a notch of 5 sends "50000" and
         ' the full range is -100000 to +100000.
