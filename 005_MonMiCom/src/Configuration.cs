@@ -401,7 +401,7 @@ namespace MonMiCom
         /// </summary>
         void ThreadConfiguration()
           {
-          int npage;
+          int cr;
 
           f_detected = false;
 
@@ -418,20 +418,20 @@ namespace MonMiCom
             this.Invoke(new GesProgressBarCallback(GesProgressBar), new object[] {1});
 
             // existe
-            npage = miCom.DialogueModule(ad, "rv", ref rep, ref timeout);
-            if (npage == 0)
+            cr = miCom.DialogueModule(ad, "rv", ref rep, ref timeout);
+            if (cr == 0)
               {
               f_detected = true;
               // configure l'adresse
-              npage = miCom.DialogueModule(ad, "sad " + adrConfig.Trim(), ref rep, ref timeout);
-              if (npage != 0)
+              cr = miCom.DialogueModule(ad, "sad " + adrConfig.Trim(), ref rep, ref timeout);
+              if (cr != 0)
                 {
                 MessageBox.Show(adrConfig, str_adr_config_failure);
                 break;
                 }
               // configure le baudrate
-              npage = miCom.DialogueModule(int.Parse(adrConfig), "sba " + baudrate, ref rep, ref timeout);
-              if (npage == 0)
+              cr = miCom.DialogueModule(int.Parse(adrConfig), "sba " + baudrate, ref rep, ref timeout);
+              if (cr == 0)
                 {
                 // fonctionne ?
                 break;
@@ -453,7 +453,7 @@ namespace MonMiCom
 
         void EndThreadConfiguration()
           {
-          int npage;
+          int cr;
           string rep = "";
           int timeout = 0;
           int adr = 0;
@@ -476,14 +476,14 @@ namespace MonMiCom
             {
             }
           
-          npage = miCom.DialogueModule(adr, "rv ", ref rep, ref timeout);
+          cr = miCom.DialogueModule(adr, "rv ", ref rep, ref timeout);
 
-          if (npage == 0) { 
+          if (cr == 0) { 
             // cherche à afficher le type du module détecté
             textBoxRep.Text = rep;
 
-            npage = miCom.GetModuleInstalled(adr, ref rep);
-            if (npage == 0)
+            cr = miCom.GetModuleInstalled(adr, ref rep);
+            if (cr == 0)
               {
               n = rep.IndexOf(" ");
               // n > 0 requires text before the first space. With no space or a leading space, the
