@@ -222,8 +222,8 @@ namespace MonMiCom
           // test liste des baudrates
           ArrayList al = new ArrayList();
           ArrayList al1;
-          // f_error stays true while inputs are valid; false cancels the start.
-          bool f_error = true;
+          // f_ok stays true while inputs are valid; false cancels the start.
+          bool f_ok = true;
 
           // configuration = arrêt
           if ((t != null) && t.IsAlive)
@@ -255,19 +255,19 @@ namespace MonMiCom
               } 
             catch {
                 MessageBox.Show(adrOrigine, str_adr_origine_error);
-                f_error = false;
+                f_ok = false;
                 }
             // An address outside 0..0x3F is refused as KeyDown and Leave mark it, not probed.
-            if (f_error && (adrDeb < 0 || adrDeb > 0x3F))
+            if (f_ok && (adrDeb < 0 || adrDeb > 0x3F))
                 {
                 MessageBox.Show(adrOrigine, str_adr_origine_error);
-                f_error = false;
+                f_ok = false;
                 }
             // The loop bounds become a single address when an original address is given.
             adrFin = adrDeb;
             }
 
-          if (f_error)
+          if (f_ok)
             {
             // ports
             miCom.portsDisabled = new string[] {"CAN"};     // CAN forcément désactivé
@@ -336,13 +336,13 @@ namespace MonMiCom
                 catch
                   {
                   MessageBox.Show(s, str_baud_list_error_1);
-                  f_error = false;
+                  f_ok = false;
                   break;
                   }
                 }
               }
 
-            if (f_error)
+            if (f_ok)
               {
               // An empty list falls back to the four BAUDRATES values, in that order.
               if (listBaudrates.Count == 0)
@@ -361,17 +361,17 @@ namespace MonMiCom
                 {
                 textBoxAdr.BackColor = Color.Red;
                 MessageBox.Show(textBoxAdr.Text, str_adr_config_error_1);
-                f_error = false;
+                f_ok = false;
                 }
               else if (textBoxBaud.BackColor == Color.Red)
                 {
                 MessageBox.Show(textBoxBaud.Text, str_baud_config_error_1);
-                f_error = false;
+                f_ok = false;
                 }
               }
             }
 
-          if (f_error)
+          if (f_ok)
             {
             // Red and the stop text mark a run in progress; EndThreadConfiguration sets them back
             // to Lime and the start text.
