@@ -220,8 +220,8 @@ namespace MonMiCom
         private void buttonConfig_Click(object sender, EventArgs e)
           {
           // test liste des baudrates
-          ArrayList al = new ArrayList();
-          ArrayList al1;
+          ArrayList portsEnabled = new ArrayList();
+          ArrayList typesEnabled;
           // f_ok stays true while inputs are valid; false cancels the start.
           bool f_ok = true;
 
@@ -272,7 +272,7 @@ namespace MonMiCom
             // ports
             miCom.portsDisabled = new string[] {"CAN"};     // CAN forcément désactivé
 
-            al.Clear();
+            portsEnabled.Clear();
             // At least one port family is always searched, with COM as the fallback, matching the
             // checkbox handlers and Initialise.
             if ((f_com == false) && (f_usb == false) && (f_eth == false)) {
@@ -282,30 +282,30 @@ namespace MonMiCom
             if (f_com) {
                 // A typed selection is passed instead of the generic family name for that family.
                 if (comSelection != null)
-                    al.Add(comSelection);
+                    portsEnabled.Add(comSelection);
                 else
-                    al.Add("COM"); 
+                    portsEnabled.Add("COM"); 
                 }
 
             if (f_usb) {
                 if (usbSelection != null)
-                    al.Add(usbSelection);
+                    portsEnabled.Add(usbSelection);
                 else
-                    al.Add("USB");  
+                    portsEnabled.Add("USB");  
                 }
 
             if (f_eth) {
                 if (ethSelection != null)
-                    al.Add(ethSelection);
+                    portsEnabled.Add(ethSelection);
                 else
-                    al.Add("ETH");
+                    portsEnabled.Add("ETH");
                 }
 
-            miCom.portsEnabled = (string[])al.ToArray(typeof(string));
+            miCom.portsEnabled = (string[])portsEnabled.ToArray(typeof(string));
 
             // types MAC
-            al1 = new ArrayList();
-            al1.Clear();
+            typesEnabled = new ArrayList();
+            typesEnabled.Clear();
 
             // At least one module type is always enabled, with xMAC as the fallback.
             if ((f_xMac == false) && (f_Mac == false)) {
@@ -313,14 +313,14 @@ namespace MonMiCom
                 }
 
             if (f_xMac) {
-                al1.Add("xMAC");
+                typesEnabled.Add("xMAC");
                 }
 
             if (f_Mac) {
-                al1.Add("MAC");
+                typesEnabled.Add("MAC");
                 }
 
-            miCom.typesModuleEnabled = (string[])al1.ToArray(typeof(string));
+            miCom.typesModuleEnabled = (string[])typesEnabled.ToArray(typeof(string));
 
             // baudrates
             if (listBaudrates != null)
