@@ -331,7 +331,7 @@ namespace MonMiCom
                 {
                 try
                   {
-                  int n = int.Parse(s);
+                  int.Parse(s);
                   }
                 catch
                   {

@@ -767,7 +767,7 @@ namespace MonMiCom
                 {
                     try
                     {
-                        int result = int.Parse(baudrate);
+                        int.Parse(baudrate);
                     }
                     catch
                     {
