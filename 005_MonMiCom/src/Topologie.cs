@@ -1365,8 +1365,7 @@ namespace MonMiCom
         private void textBoxAdrFirst_KeyDown(object sender, KeyEventArgs e)
         {
             int a;
-            Keys k = e.KeyCode;
-            switch (k)
+            switch (e.KeyCode)
             {
                 case Keys.Return:
                     try
@@ -1447,8 +1446,7 @@ namespace MonMiCom
         private void textBoxAdrLast_KeyDown(object sender, KeyEventArgs e)
         {
             int a;
-            Keys k = e.KeyCode;
-            switch (k)
+            switch (e.KeyCode)
             {
                 case Keys.Return:
                     try
