@@ -692,7 +692,7 @@ namespace MonMiCom
                 textBoxListBaud.Text = textBoxListBaud.Text + baudrate + "\r\n";
             }
 
-            numericUpDownSuivi.Value = (decimal)Parametres.periodeSuivi;
+            numericUpDownSuivi.Value = Parametres.periodeSuivi;
             numericUpDownSuivi.BackColor = Color.White;
 
             // A negative address is normalised to the -1 sentinel, and the designer default text
