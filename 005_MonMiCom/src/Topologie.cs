@@ -1012,7 +1012,7 @@ namespace MonMiCom
             int SECoutCroix = 0;
             int x = 0;
             
-            for (int i = 0; i < 3; i++)
+            for (int i = 0; i < INDEX_MAX; i++)
             {
                 // liste des noeuds ports développés avant la reconstruction de l'arbre
                 ExpandedPortList[i] = new List<ExpandedPortClass>();
@@ -1032,11 +1032,11 @@ namespace MonMiCom
                 treeView.Nodes[i].Nodes.Clear();
             }
 
-            for( int i = 0; i < 3 ; i++)
+            for( int i = 0; i < INDEX_MAX ; i++)
             {
-                if ((i == 0 && Parametres.f_com == false)
-                    || (i == 1 && Parametres.f_usb == false)
-                    || (i == 2 && Parametres.f_eth == false))
+                if ((i == INDEX_COM && Parametres.f_com == false)
+                    || (i == INDEX_USB && Parametres.f_usb == false)
+                    || (i == INDEX_ETH && Parametres.f_eth == false))
                 {
                     treeView.Nodes[i].BackColor = Color.Gainsboro;
                     treeView.Nodes[i].NodeFont = new Font("Microsoft Sans Serif", 8.25F, FontStyle.Italic, GraphicsUnit.Point, ((byte)(162)));
