@@ -845,7 +845,7 @@ namespace MonMiCom
             GesProgressBarCallback callbackGPB = new GesProgressBarCallback(GesProgressBar);
             EndThreadTopologieCallback callback1 = new EndThreadTopologieCallback(EndThreadTopologie);
             AfficheThreadTopologieCallback callback2 = new AfficheThreadTopologieCallback(AfficheThreadTopologie);
-            int e = 0;
+            int cr = 0;
             int idCom;
             string psz_reply = "";
             int i_status = 0;
@@ -907,17 +907,17 @@ namespace MonMiCom
                             if (idCom > 0)
                             {
                                 this.Invoke(callbackGPB, 1);
-                                e = miCom.Dialogue(idCom, "R00", ref psz_reply, ref i_status);
+                                cr = miCom.Dialogue(idCom, "R00", ref psz_reply, ref i_status);
                                 try
                                 {
                                     // Any reply other than exactly 8 characters, or a reply that
                                     // makes Length throw, counts as failure, so another module
                                     // answering "R00" is not taken for a console module.
                                     if (psz_reply.Length != 8) // protection module inadapté
-                                        e = -1;
+                                        cr = -1;
                                 }
-                                catch { e = -1; }
-                                if (e == 0)
+                                catch { cr = -1; }
+                                if (cr == 0)
                                 {
                                     baudsList.Add("38400");
                                     protocolesList.Add("Console");
@@ -955,10 +955,10 @@ namespace MonMiCom
                                 // enabled. With xMac off, the "/mac23/" form is sent whatever
                                 // f_Mac holds.
                                 if (Parametres.f_xMac != false)
-                                    e = miCom.Dialogue(idCom, adr.ToString("D2") + "RV", ref psz_reply, ref i_status);
-                                if ((Parametres.f_xMac == false) || ((e != 0) && (Parametres.f_Mac == true)))
-                                    e = miCom.Dialogue(idCom, "/mac23/" + adr.ToString("D2") + "RV", ref psz_reply, ref i_status);
-                                if (e == 0)
+                                    cr = miCom.Dialogue(idCom, adr.ToString("D2") + "RV", ref psz_reply, ref i_status);
+                                if ((Parametres.f_xMac == false) || ((cr != 0) && (Parametres.f_Mac == true)))
+                                    cr = miCom.Dialogue(idCom, "/mac23/" + adr.ToString("D2") + "RV", ref psz_reply, ref i_status);
+                                if (cr == 0)
                                 {
                                     baudsList.Add(baud);
                                     protocolesList.Add("Xon");
