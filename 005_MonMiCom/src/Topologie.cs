@@ -843,8 +843,8 @@ namespace MonMiCom
             // Worker body. It makes one pass over the enabled port types, or repeats passes 20 ms
             // apart while continuous mode is on, until stopped. UI work goes through Invoke.
             GesProgressBarCallback callbackGPB = new GesProgressBarCallback(GesProgressBar);
-            EndThreadTopologieCallback callback1 = new EndThreadTopologieCallback(EndThreadTopologie);
-            AfficheThreadTopologieCallback callback2 = new AfficheThreadTopologieCallback(AfficheThreadTopologie);
+            EndThreadTopologieCallback callbackEnd = new EndThreadTopologieCallback(EndThreadTopologie);
+            AfficheThreadTopologieCallback callbackAffiche = new AfficheThreadTopologieCallback(AfficheThreadTopologie);
             int cr = 0;
             int idCom;
             string psz_reply = "";
@@ -979,7 +979,7 @@ namespace MonMiCom
                     }
                 }
 
-                this.Invoke(callback2);
+                this.Invoke(callbackAffiche);
 
                 // f_continu is read on every pass, so unticking the box ends the scan after the
                 // current pass.
@@ -988,7 +988,7 @@ namespace MonMiCom
 
                 Thread.Sleep(20);
             }
-            this.Invoke(callback1);
+            this.Invoke(callbackEnd);
         }
 
         /// <summary>
