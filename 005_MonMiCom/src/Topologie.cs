@@ -1009,8 +1009,8 @@ namespace MonMiCom
             treeView.BeginUpdate();
 
             TreeNode nodePort, nodeModule;
-            int SECoutCroix = 0;
-            int x = 0;
+            int portShade = 0;
+            int moduleShade = 0;
             
             for (int i = 0; i < INDEX_MAX; i++)
             {
@@ -1048,25 +1048,25 @@ namespace MonMiCom
                     treeView.Nodes[i].BackColor = Color.FromArgb(192, 255, 192);
                     // The alternating shade restarts for each port type. An empty port is greyed
                     // and restarts the alternation.
-                    SECoutCroix = 0;
+                    portShade = 0;
                     foreach (nodeTreeViewClass portFound in nodesList[i])
                     {
                         nodePort = treeView.Nodes[i].Nodes.Add(portFound.path);
-                        if (SECoutCroix == 0)
+                        if (portShade == 0)
                         {
                             nodePort.BackColor = System.Drawing.Color.FromArgb(255, 255, 128);
-                            SECoutCroix = 1;
+                            portShade = 1;
                         }
                         else
                         {
                             nodePort.BackColor = System.Drawing.Color.FromArgb(255, 255, 192);
-                            SECoutCroix = 0;
+                            portShade = 0;
                         }
                         if (portFound.modulesList.Count == 0)
                         {
                             nodePort.BackColor = Color.Gainsboro;
                             nodePort.NodeFont = new Font("Microsoft Sans Serif", 8.25F, FontStyle.Italic, GraphicsUnit.Point, ((byte)(162)));
-                            SECoutCroix = 0;
+                            portShade = 0;
                         }
                         // Port-type index i doubles as the image index, since IMAGE_COM, IMAGE_USB
                         // and IMAGE_ETH equal the matching INDEX_ values.
@@ -1074,19 +1074,19 @@ namespace MonMiCom
                         nodePort.SelectedImageIndex = i;
 
                         // noeud module
-                        x = 0;
+                        moduleShade = 0;
                         foreach (string moduleFound in portFound.modulesList)
                         {
                             nodeModule = nodePort.Nodes.Add(moduleFound);
-                            if (x == 0)
+                            if (moduleShade == 0)
                             {
                                 nodeModule.BackColor = Color.LightCyan;
-                                x = 1;
+                                moduleShade = 1;
                             }
                             else
                             {
                                 nodeModule.BackColor = Color.MintCream;
-                                x = 0;
+                                moduleShade = 0;
                             }
                             // "sécateur" comes from the console entry built by the scan and
                             // selects the shear icon.
