@@ -1629,7 +1629,7 @@ namespace MonMiCom
         {
             int i;
             string[] res;
-            string subStrVar1 = "";
+            string moduleType = "";
             string adresse = "";
             int adrOrigine = 0;
             int x, y;
@@ -1680,13 +1680,13 @@ namespace MonMiCom
                                     break;
                                 }
 
-                                subStrVar1 = res[1].Trim();
-                                subStrVar1 = subStrVar1.ToUpper(); // pour if ultérieur
-                                if (subStrVar1.Length >= 3)
-                                    subStrVar1 = subStrVar1.Substring(0, 3);
+                                moduleType = res[1].Trim();
+                                moduleType = moduleType.ToUpper(); // pour if ultérieur
+                                if (moduleType.Length >= 3)
+                                    moduleType = moduleType.Substring(0, 3);
                                 // A Mac module gets the prefix "M", giving for example "M12". xMac
                                 // modules keep the bare number.
-                                if (subStrVar1 == "MAC")
+                                if (moduleType == "MAC")
                                     adresse = "M";
 
                                 form.WindowState = FormWindowState.Normal;
@@ -1731,7 +1731,7 @@ namespace MonMiCom
 
             int i;
             string[] res;
-            string subStrVar1 = "";
+            string moduleType = "";
             int adrOrigine = 0;
             int baudrate = 0;
             int x, y;
@@ -1818,16 +1818,16 @@ namespace MonMiCom
                                         break;
                                 }
 
-                                subStrVar1 = res[1].Trim();
-                                subStrVar1 = subStrVar1.ToUpper(); // pour if ultérieur
-                                if (subStrVar1.Length >= 3)
-                                    subStrVar1 = subStrVar1.Substring(0, 3);
+                                moduleType = res[1].Trim();
+                                moduleType = moduleType.ToUpper(); // pour if ultérieur
+                                if (moduleType.Length >= 3)
+                                    moduleType = moduleType.Substring(0, 3);
 
                                 Configuration.f_xMac = true;
                                 Configuration.f_Mac = false;
                                 // The second part decides the protocol. A part starting with "MAC"
                                 // selects Mac, and anything else selects xMac.
-                                if (subStrVar1 == "MAC")
+                                if (moduleType == "MAC")
                                 {
                                     Configuration.f_xMac = false;
                                     Configuration.f_Mac = true;
