@@ -106,7 +106,7 @@ namespace DaldeTia.Axe
         {
             // One shared text for every zero-valued setting, so all of them start from exactly the
             // same string.
-            string MemoireOint = "+0";
+            string DefaultData = "+0";
             // The base class runs first. Values assigned after this call override anything it set
             // for the same members.
             base.SetData(WhoIam);
@@ -115,20 +115,20 @@ namespace DaldeTia.Axe
             // Same text as the DefaultValue on Accel_Time. Change both together.
             MyAccelerationTime = "+1000";
             MyDecelerationTime = "+1000";
-            MyInterpolCount = MemoireOint;
+            MyInterpolCount = DefaultData;
             // Same text as the DefaultValue on Interpol_Fifosize.
             MyInterpolFifoSize = "+64";
-            MyInterpolMode = MemoireOint;
+            MyInterpolMode = DefaultData;
             // Same text as the DefaultValue on Interpol_Time.
             MyInterpolTime = "+100";
-            MyM1 = MemoireOint;
-            MyM2 = MemoireOint;
-            MyM3 = MemoireOint;
-            MyM4 = MemoireOint;
-            MyM5 = MemoireOint;
-            MyM6 = MemoireOint;
-            MyM7 = MemoireOint;
-            MyM8 = MemoireOint;
+            MyM1 = DefaultData;
+            MyM2 = DefaultData;
+            MyM3 = DefaultData;
+            MyM4 = DefaultData;
+            MyM5 = DefaultData;
+            MyM6 = DefaultData;
+            MyM7 = DefaultData;
+            MyM8 = DefaultData;
             MyOptimizedCurrent = MIAxe.OnOffOptions.OFF;
             // Same text as the DefaultValue on Output_Config.
             MyOutputConfig = "+3";
@@ -136,41 +136,41 @@ namespace DaldeTia.Axe
             MyReference = MIAxe.OnOffOptions.OFF;
             // Speed is read-only and returns "?" while offline, so this value is seen only after
             // an online read replaces it.
-            MySpeed = MemoireOint;
+            MySpeed = DefaultData;
             // The "0" field initializers on the V and M fields are replaced here by "+0". Timer
             // fields are not reset here and keep their initializer "0".
-            MyV1 = MemoireOint;
-            MyV2 = MemoireOint;
-            MyV3 = MemoireOint;
-            MyV4 = MemoireOint;
-            MyV5 = MemoireOint;
-            MyV6 = MemoireOint;
-            MyV7 = MemoireOint;
-            MyV8 = MemoireOint;
-            MyV9 = MemoireOint;
-            MyV10 = MemoireOint;
-            MyV11 = MemoireOint;
-            MyV12 = MemoireOint;
-            MyV13 = MemoireOint;
-            MyV14 = MemoireOint;
-            MyV15 = MemoireOint;
-            MyV16 = MemoireOint;
-            MyV17 = MemoireOint;
-            MyV18 = MemoireOint;
-            MyV19 = MemoireOint;
-            MyV20 = MemoireOint;
-            MyV21 = MemoireOint;
-            MyV22 = MemoireOint;
-            MyV23 = MemoireOint;
-            MyV24 = MemoireOint;
-            MyV25 = MemoireOint;
-            MyV26 = MemoireOint;
-            MyV27 = MemoireOint;
-            MyV28 = MemoireOint;
-            MyV29 = MemoireOint;
-            MyV30 = MemoireOint;
-            MyV31 = MemoireOint;
-            MyV32 = MemoireOint;
+            MyV1 = DefaultData;
+            MyV2 = DefaultData;
+            MyV3 = DefaultData;
+            MyV4 = DefaultData;
+            MyV5 = DefaultData;
+            MyV6 = DefaultData;
+            MyV7 = DefaultData;
+            MyV8 = DefaultData;
+            MyV9 = DefaultData;
+            MyV10 = DefaultData;
+            MyV11 = DefaultData;
+            MyV12 = DefaultData;
+            MyV13 = DefaultData;
+            MyV14 = DefaultData;
+            MyV15 = DefaultData;
+            MyV16 = DefaultData;
+            MyV17 = DefaultData;
+            MyV18 = DefaultData;
+            MyV19 = DefaultData;
+            MyV20 = DefaultData;
+            MyV21 = DefaultData;
+            MyV22 = DefaultData;
+            MyV23 = DefaultData;
+            MyV24 = DefaultData;
+            MyV25 = DefaultData;
+            MyV26 = DefaultData;
+            MyV27 = DefaultData;
+            MyV28 = DefaultData;
+            MyV29 = DefaultData;
+            MyV30 = DefaultData;
+            MyV31 = DefaultData;
+            MyV32 = DefaultData;
         }
 
         #endregion
