@@ -20,12 +20,10 @@ namespace DaldeTia.Axe
         {
             // All cached defaults are set before base.SetData so the base sees this family's
             // values.
-            String tmp;
-            tmp = "+0";
             MyCloseLoop = OnOffOptions.OFF;
             MyCurrentRatio = "+500";
             MyRatedCurrent = "+2500";
-            MyEncoder = tmp;
+            MyEncoder = "+0";
             base.SetData(WhoIam);
             // The collector is rebuilt after the base call so MyType becomes the first BMAC
             // variant.
