@@ -2403,7 +2403,7 @@ namespace DaldeTia.Axe
 				{ 
 					if(  value.GetType() == typeof(string) ) 
 					{ 
-						return (string)value;
+						return value;
 					} 
 					return base.ConvertFrom( context, culture, value ); 
 				}
@@ -2627,7 +2627,6 @@ namespace DaldeTia.Axe
 			public object ConvertComMiFromString(System.ComponentModel.ITypeDescriptorContext context,
 													 string _name)
 			{
-				object result;
 				// "(none)" maps back to null, matching ConvertTo.
 				if (_name.CompareTo("(none)") == 0) return (null);
 
@@ -2637,8 +2636,7 @@ namespace DaldeTia.Axe
 					{
 						if (((DaldeTia.Com.MiCom) EachComponent).DesignName.CompareTo(_name) == 0)
 						{
-							result = (DaldeTia.Com.MiCom) EachComponent;
-							return (result);
+							return (EachComponent);
 						}
 					}
 				}
