@@ -2412,8 +2412,8 @@ namespace DaldeTia.Axe
 				{
 					// The type list comes from the instance's own collector, so each axis type
 					// offers its own choices.
-					MIAxe myobj = (MIAxe) context.Instance;
-					return new System.ComponentModel.TypeConverter.StandardValuesCollection(myobj._infoType_Collector);
+					MIAxe axe = (MIAxe) context.Instance;
+					return new System.ComponentModel.TypeConverter.StandardValuesCollection(axe._infoType_Collector);
 				}
 			}
 
