@@ -2113,7 +2113,7 @@ namespace DaldeTia.Com
             {
                 if ((string.Compare(path, 0, "COM", 0, 3, true) == 0))
                 {
-                    hdrv = 0;
+                    hdrv = N_DRIVER_COM;
                 }
                 else if ((string.Compare(path, 0, "CAN", 0, 3, true) == 0))
                 {
@@ -3885,8 +3885,8 @@ namespace DaldeTia.Com
 
             // MAC23 maps to index 0 and MAC34 to index 1 in Npas, KL and KR.
             p.typeMac = type - 1;
-            if (p.typeMac < 0) p.typeMac = 0;
-            if (p.typeMac > 1) p.typeMac = 1;
+            if (p.typeMac < TYPE_MAC23) p.typeMac = TYPE_MAC23;
+            if (p.typeMac > TYPE_MAC34) p.typeMac = TYPE_MAC34;
 
             do
             {
@@ -4262,9 +4262,9 @@ namespace DaldeTia.Com
                         case 'i':
                             if (p.typeReadParam == 0)
                             {
-                                if (p.typeMac == 1)
+                                if (p.typeMac == TYPE_MAC34)
                                 {
-                                    p.typeReadParam = 1;
+                                    p.typeReadParam = N_READ_INOMINAL;
                                     p.cde1 = addrMod.ToString("X2") + "2A4000000000";
                                     break;
                                 }
@@ -4534,7 +4534,7 @@ namespace DaldeTia.Com
                         case 'A':
                             if (p.typeReadParam == 0)
                             {
-                                p.typeReadParam = 4;
+                                p.typeReadParam = N_READ_HIGH_SPEED;
                                 p.cde1 = addrMod.ToString("X2") + "250000000000";
                                 break;
                             }
@@ -4557,13 +4557,13 @@ namespace DaldeTia.Com
                         case 'H':
                             if (p.typeReadParam == 0)
                             {
-                                p.typeReadParam = 4;
+                                p.typeReadParam = N_READ_HIGH_SPEED;
                                 p.cde1 = addrMod.ToString("X2") + "250000000000";
                                 break;
                             }
                             if (p.typeReadParam == N_READ_HIGH_SPEED)
                             {
-                                p.typeReadParam = 5;
+                                p.typeReadParam = N_READ_COEFF_ACC;
                                 p.cde1 = addrMod.ToString("X2") + "260000000000";
                                 break;
                             }
