@@ -2841,7 +2841,7 @@ namespace DaldeTia.Com
         private int Search_Module_On_Pipes_Installed(configClass config, moduleClass module)
         {
             int handle;
-            int handlePipe;
+            int hdrv;
             int retour = 0;
             int cr;
             bool exec;
@@ -2901,20 +2901,20 @@ namespace DaldeTia.Com
                     {
                         adrBase = adrBase + globalAdresse;
                         handle = pipe.hCom;
-                        handlePipe = pipe.hDrv;
+                        hdrv = pipe.hDrv;
                         adresseModule = adrBase & 0x0000007F;
-                        if (handlePipe != N_DRIVER_CAN) adresseModule = adrBase & 0x0000003F;
+                        if (hdrv != N_DRIVER_CAN) adresseModule = adrBase & 0x0000003F;
                         if (f_xMacEnabled && !f_driverCAN)
                         {
                             // The plain "RV" probe is tried first when non-MAC types are on and
                             // the target is not CAN-only; the /MAC23/ form is the fallback.
-                            retour = _Dialogue(handlePipe, handle, adresseModule.ToString("D2") + "RV", ref reponse, ref status);
+                            retour = _Dialogue(hdrv, handle, adresseModule.ToString("D2") + "RV", ref reponse, ref status);
                         }
                         if (retour != 0)
                         {
                             if (f_MacEnabled || f_driverCAN)
                             {
-                                retour = _Dialogue(handlePipe, handle, "/MAC23/" + adresseModule.ToString("D2") + "RV", ref reponse, ref status);
+                                retour = _Dialogue(hdrv, handle, "/MAC23/" + adresseModule.ToString("D2") + "RV", ref reponse, ref status);
                             }
                         }
                     }
@@ -2966,7 +2966,7 @@ namespace DaldeTia.Com
         {
             bool found = false;
             int cr;
-            int hdrv;
+            int handle;
             int retour = 0;
             int adr = 0;
             int adrBase = 0;
@@ -3023,14 +3023,14 @@ namespace DaldeTia.Com
                         {
                             string protsTest = p;
                             if (protocole != null) protsTest = protocole;
-                            hdrv = __Open(N_DRIVER_COM, port, baudrate, protsTest, null);
-                            if (hdrv > 0)
+                            handle = __Open(N_DRIVER_COM, port, baudrate, protsTest, null);
+                            if (handle > 0)
                             {
                                 retour = -1;
                                 field = adr & 0x0000003F;
                                 if (f_driverF30xx)
                                 {
-                                    retour = _Dialogue(N_DRIVER_COM, hdrv, "R00", ref reponse, ref status);
+                                    retour = _Dialogue(N_DRIVER_COM, handle, "R00", ref reponse, ref status);
                                     // An F30xx answer counts only when it is exactly 8 characters
                                     // long.
                                     if (retour == 0 && (reponse.Length != 8))
@@ -3042,13 +3042,13 @@ namespace DaldeTia.Com
                                 {
                                     if (f_xMacEnabled && !f_driverCAN)
                                     {
-                                        retour = _Dialogue(N_DRIVER_COM, hdrv, field.ToString("D2") + "RV", ref reponse, ref status);
+                                        retour = _Dialogue(N_DRIVER_COM, handle, field.ToString("D2") + "RV", ref reponse, ref status);
                                     }
                                     if (retour != 0)
                                     {
                                         if (f_MacEnabled || f_driverCAN)
                                         {
-                                            retour = _Dialogue(N_DRIVER_COM, hdrv, "/MAC23/" + field.ToString("D2") + "RV", ref reponse, ref status);
+                                            retour = _Dialogue(N_DRIVER_COM, handle, "/MAC23/" + field.ToString("D2") + "RV", ref reponse, ref status);
                                         }
                                     }
                                 }
@@ -3081,7 +3081,7 @@ namespace DaldeTia.Com
                                     {
                                         module.type = typeModule;
                                         module.pipe = new pipeClass();
-                                        module.pipe.hCom = hdrv;
+                                        module.pipe.hCom = handle;
                                         module.pipe.hDrv = N_DRIVER_COM;
                                         module.pipe.adrBase = adrBase;
                                         module.pipe.nbr = 1;
@@ -3093,7 +3093,7 @@ namespace DaldeTia.Com
                                     }
                                     else retour = -1;
                                 }
-                                if (retour != 0) __Close(N_DRIVER_COM, hdrv);
+                                if (retour != 0) __Close(N_DRIVER_COM, handle);
                             }
                             // A fixed protocol or baudrate from the config stops the loop after
                             // one try, so other values are not tried.
@@ -3119,20 +3119,20 @@ namespace DaldeTia.Com
                     {
                         string baudrate = baudcan;
                         if (baudRate != null) baudrate = baudRate;
-                        hdrv = __Open(N_DRIVER_CAN, port, baudrate, null, null);
-                        if (hdrv > 0)
+                        handle = __Open(N_DRIVER_CAN, port, baudrate, null, null);
+                        if (handle > 0)
                         {
                             field = adr & 0x7F;
                             retour = -1;
                             if (f_xMacEnabled && !f_driverCAN)
                             {
-                                retour = _Dialogue(N_DRIVER_CAN, hdrv, field.ToString("D2") + "RV", ref reponse, ref status);
+                                retour = _Dialogue(N_DRIVER_CAN, handle, field.ToString("D2") + "RV", ref reponse, ref status);
                             }
                             if (retour != 0)
                             {
                                 if (f_MacEnabled || f_driverCAN)
                                 {
-                                    retour = _Dialogue(N_DRIVER_CAN, hdrv, "/MAC23/" + field.ToString("D2") + "RV", ref reponse, ref status);
+                                    retour = _Dialogue(N_DRIVER_CAN, handle, "/MAC23/" + field.ToString("D2") + "RV", ref reponse, ref status);
                                 }
                             }
                             if (retour == 0)
@@ -3151,7 +3151,7 @@ namespace DaldeTia.Com
                                 {
                                     if (strings.Length >= 2) module.type = strings[1].Trim();
                                     module.pipe = new pipeClass();
-                                    module.pipe.hCom = hdrv;
+                                    module.pipe.hCom = handle;
                                     module.pipe.hDrv = N_DRIVER_CAN;
                                     module.pipe.adrBase = adrBase;
                                     module.pipe.nbr = 1;
@@ -3163,7 +3163,7 @@ namespace DaldeTia.Com
                                 }
                                 else retour = -1;
                             }
-                            if (retour != 0) __Close(N_DRIVER_CAN, hdrv);
+                            if (retour != 0) __Close(N_DRIVER_CAN, handle);
                         }
                         if (found || baudRate != null) break;
                     }
@@ -3190,14 +3190,14 @@ namespace DaldeTia.Com
                                 {
                                     string protsTest = p;
                                     if (protocole != null) protsTest = protocole;
-                                    hdrv = __Open(N_DRIVER_USB, port, baudrate, protsTest, null);
-                                    if (hdrv > 0)
+                                    handle = __Open(N_DRIVER_USB, port, baudrate, protsTest, null);
+                                    if (handle > 0)
                                     {
                                         retour = -1;
                                         field = adr & 0x0000003F;
                                         if (f_driverF30xx)
                                         {
-                                            retour = _Dialogue(N_DRIVER_USB, hdrv, "R00", ref reponse, ref status);
+                                            retour = _Dialogue(N_DRIVER_USB, handle, "R00", ref reponse, ref status);
                                             if (retour == 0 && (reponse.Length != 8))
                                             {
                                                 retour = -1;
@@ -3207,13 +3207,13 @@ namespace DaldeTia.Com
                                         {
                                             if (f_xMacEnabled && !f_driverCAN)
                                             {
-                                                retour = _Dialogue(N_DRIVER_USB, hdrv, field.ToString("D2") + "RV", ref reponse, ref status);
+                                                retour = _Dialogue(N_DRIVER_USB, handle, field.ToString("D2") + "RV", ref reponse, ref status);
                                             }
                                             if (retour != 0)
                                             {
                                                 if (f_MacEnabled || f_driverCAN)
                                                 {
-                                                    retour = _Dialogue(N_DRIVER_USB, hdrv, "/MAC23/" + field.ToString("D2") + "RV", ref reponse, ref status);
+                                                    retour = _Dialogue(N_DRIVER_USB, handle, "/MAC23/" + field.ToString("D2") + "RV", ref reponse, ref status);
                                                 }
                                             }
                                         }
@@ -3246,14 +3246,14 @@ namespace DaldeTia.Com
                                             {
                                                 module.type = typeModule;
                                                 module.pipe = new pipeClass();
-                                                module.pipe.hCom = hdrv;
+                                                module.pipe.hCom = handle;
                                                 module.pipe.hDrv = N_DRIVER_USB;
                                                 module.pipe.adrBase = adrBase;
                                                 module.pipe.nbr = (1);
                                                 module.pipe.f_multi = false;
                                                 // A handle with any bits set in 0x7F000000 marks a
                                                 // single-user link, so the pipe is not shared.
-                                                if ((hdrv & 0x7F000000) == 0) module.pipe.f_multi = true;
+                                                if ((handle & 0x7F000000) == 0) module.pipe.f_multi = true;
                                                 module.pipe.path = "USB";
                                                 module.pipe.baudrate = baudrate;
                                                 module.pipe.protocole = protsTest;
@@ -3261,7 +3261,7 @@ namespace DaldeTia.Com
                                             }
                                             else retour = (-1);
                                         }
-                                        if (retour != 0) __Close(N_DRIVER_USB, hdrv);
+                                        if (retour != 0) __Close(N_DRIVER_USB, handle);
                                     }
                                     if (found || protocole != null) break;
                                 }
@@ -3289,14 +3289,14 @@ namespace DaldeTia.Com
                             {
                                 string protsTest = p;
                                 if (protocole != null) protsTest = protocole;
-                                hdrv = __Open(N_DRIVER_ETH, port, baudrate, protsTest, null);
-                                if (hdrv > 0)
+                                handle = __Open(N_DRIVER_ETH, port, baudrate, protsTest, null);
+                                if (handle > 0)
                                 {
                                     retour = -1;
                                     field = adr & 0x0000003F;
                                     if (f_driverF30xx)
                                     {
-                                        retour = _Dialogue(N_DRIVER_ETH, hdrv, "R00", ref reponse, ref status);
+                                        retour = _Dialogue(N_DRIVER_ETH, handle, "R00", ref reponse, ref status);
                                         if (retour == 0 && (reponse.Length != 8))
                                         {
                                             retour = -1;
@@ -3306,13 +3306,13 @@ namespace DaldeTia.Com
                                     {
                                         if (f_xMacEnabled && !f_driverCAN)
                                         {
-                                            retour = _Dialogue(N_DRIVER_ETH, hdrv, field.ToString("D2") + "RV", ref reponse, ref status);
+                                            retour = _Dialogue(N_DRIVER_ETH, handle, field.ToString("D2") + "RV", ref reponse, ref status);
                                         }
                                         if (retour != 0)
                                         {
                                             if (f_MacEnabled || f_driverCAN)
                                             {
-                                                retour = _Dialogue(N_DRIVER_ETH, hdrv, "/MAC23/" + field.ToString("D2") + "RV", ref reponse, ref status);
+                                                retour = _Dialogue(N_DRIVER_ETH, handle, "/MAC23/" + field.ToString("D2") + "RV", ref reponse, ref status);
                                             }
                                         }
                                     }
@@ -3345,12 +3345,12 @@ namespace DaldeTia.Com
                                         {
                                             module.type = typeModule;
                                             module.pipe = new pipeClass();
-                                            module.pipe.hCom = hdrv;
+                                            module.pipe.hCom = handle;
                                             module.pipe.hDrv = N_DRIVER_ETH;
                                             module.pipe.adrBase = adrBase;
                                             module.pipe.nbr = (1);
                                             module.pipe.f_multi = false;
-                                            if ((hdrv & 0x7F000000) == 0) module.pipe.f_multi = true;
+                                            if ((handle & 0x7F000000) == 0) module.pipe.f_multi = true;
                                             module.pipe.path = "ETH";
                                             module.pipe.baudrate = baudrate;
                                             module.pipe.protocole = protsTest;
@@ -3358,7 +3358,7 @@ namespace DaldeTia.Com
                                         }
                                         else retour = (-1);
                                     }
-                                    if (retour != 0) __Close(N_DRIVER_ETH, hdrv);
+                                    if (retour != 0) __Close(N_DRIVER_ETH, handle);
                                 }
                                 if (found || protocole != null) break;
                             }
