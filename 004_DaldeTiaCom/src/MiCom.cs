@@ -2843,7 +2843,7 @@ namespace DaldeTia.Com
             int handle;
             int hdrv;
             int retour = 0;
-            int cr;
+            int pathClass;
             bool exec;
             int adr;
             int adrBase;
@@ -2861,14 +2861,14 @@ namespace DaldeTia.Com
             }
             // Path class: 0 none or unknown, 1 COMn, 2 COM, 3 CANn, 4 CAN, 5 USB, 6 ETH. Generic
             // classes match pipes on the first three characters; named ones need an exact path.
-            cr = Ges_Tri_Path(config.path);
+            pathClass = Ges_Tri_Path(config.path);
             adr = 0;
             foreach (pipeClass pipe in listPipes)
             {
                 exec = false;
                 if (pipe.f_multi)
                 {
-                    switch (cr)
+                    switch (pathClass)
                     {
                         case 0:
                             exec = true;
@@ -2948,7 +2948,7 @@ namespace DaldeTia.Com
                     }
                     // With an exact COM or CAN path only the first matching pipe is tried before
                     // giving up.
-                    if (cr == 1 || cr == 3)
+                    if (pathClass == 1 || pathClass == 3)
                     {
                         return 0x03EB;
                     }
@@ -2965,7 +2965,7 @@ namespace DaldeTia.Com
         private int Search_Module_On_New_Pipe(configClass config, moduleClass module)
         {
             bool found = false;
-            int cr;
+            int pathClass;
             int handle;
             int retour = 0;
             int adr = 0;
@@ -2980,7 +2980,7 @@ namespace DaldeTia.Com
             bool f_driverCAN = false;
             bool f_driverF30xx = false;
 
-            cr = Ges_Tri_Path(config.path);
+            pathClass = Ges_Tri_Path(config.path);
             // High address bands force link settings: CAN-only MAC probing, console protocol, or
             // F30xx at 38400 with the console protocol. Only the low 16 bits are then used as the
             // address.
@@ -3003,12 +3003,12 @@ namespace DaldeTia.Com
             }
             adresseModule &= 0xFFFF;
 
-            if (cr < 3)   // si com ou tous autorisé
+            if (pathClass < 3)   // si com ou tous autorisé
             {
                 Get_Paths_Com();
                 foreach (string port in listCom)
                 {
-                    if (cr == 1 && string.Compare(config.path, port, true) != 0) continue;
+                    if (pathClass == 1 && string.Compare(config.path, port, true) != 0) continue;
                     adrBase = Get_adrPort(port);
                     // Port base addresses from listPortsAdresse shift the module address. Example:
                     // module 20 on a port with base 16 probes address 4, plus the group address.
@@ -3105,12 +3105,12 @@ namespace DaldeTia.Com
                 }
             }
 
-            if ((!found) && (cr == 0 || cr == 3 || cr == 4))  // can
+            if ((!found) && (pathClass == 0 || pathClass == 3 || pathClass == 4))  // can
             {
                 Get_Paths_Can();
                 foreach (string port in listCan)
                 {
-                    if (cr == 3 && string.Compare(config.path, port, true) != 0) continue;
+                    if (pathClass == 3 && string.Compare(config.path, port, true) != 0) continue;
                     adrBase = Get_adrPort(port);
                     adr = adresseModule - adrBase;
                     if (adr < 0) continue;
@@ -3171,7 +3171,7 @@ namespace DaldeTia.Com
                 }
             }
 
-            if ((!found) && (cr == 0 || cr == 5))  // usb
+            if ((!found) && (pathClass == 0 || pathClass == 5))  // usb
             {
                 Get_Paths_Usb();
                 {
@@ -3273,7 +3273,7 @@ namespace DaldeTia.Com
                 }
             }
 
-            if ((!found) && (cr == 0 || cr == 6))  // eth
+            if ((!found) && (pathClass == 0 || pathClass == 6))  // eth
             {
                 Get_Paths_Eth();
                 {
@@ -3381,18 +3381,18 @@ namespace DaldeTia.Com
         }
         private int Ges_Tri_Path(string path)
         {
-            int cr = 0;
+            int pathClass = 0;
             try
             {
-                if ((string.Compare(path, 0, "COM", 0, 3, true) == 0)) cr = 1;
-                if (String.Compare(path, "COM", true) == 0) cr = 2;
-                if ((string.Compare(path, 0, "CAN", 0, 3, true) == 0)) cr = 3;
-                if (String.Compare(path, "CAN", true) == 0) cr = 4;
-                if (String.Compare(path, "USB", true) == 0) cr = 5;
-                if (String.Compare(path, "ETH", true) == 0) cr = 6;
+                if ((string.Compare(path, 0, "COM", 0, 3, true) == 0)) pathClass = 1;
+                if (String.Compare(path, "COM", true) == 0) pathClass = 2;
+                if ((string.Compare(path, 0, "CAN", 0, 3, true) == 0)) pathClass = 3;
+                if (String.Compare(path, "CAN", true) == 0) pathClass = 4;
+                if (String.Compare(path, "USB", true) == 0) pathClass = 5;
+                if (String.Compare(path, "ETH", true) == 0) pathClass = 6;
             }
             catch { }
-            return cr;
+            return pathClass;
         }
         /// <summary>
         /// Finds the base address for a port: an exact path match first, then a three-letter
