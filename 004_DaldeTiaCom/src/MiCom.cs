@@ -1048,7 +1048,6 @@ namespace DaldeTia.Com
         /// </summary>
         private int _SetOnLine()
         {
-            configClass config;
             int index = 0;
 
             if (f_loggUsingComponent) _Logg(DateTime.Now, "Using  _SetOnLine()", DateTime.Now, null);
@@ -1065,9 +1064,8 @@ namespace DaldeTia.Com
                         return err;
                     }
                 }
-                foreach (configClass c in listConfig)
+                foreach (configClass config in listConfig)
                 {
-                    config = c;
                     // The running index keeps each module at the same position as its config.
                     Insert_One_Module_To_listModule(config, index);
                     index++;
@@ -1388,10 +1386,8 @@ namespace DaldeTia.Com
         {
             string strAdr = "";
             int index = 0;
-            char car;
-            foreach (char c in commande)
+            foreach (char car in commande)
             {
-                car = c;
                 if (car < '0' || car > '9') break;
                 strAdr = strAdr + car;
                 index++;
@@ -2825,9 +2821,7 @@ namespace DaldeTia.Com
             {
                 if (String.Compare(t, line, true) == 0)
                 {
-                    char x;
-                    x = t[0];
-                    if (x == 'M') f_MacEnabled = true; else f_xMacEnabled = true;
+                    if (t[0] == 'M') f_MacEnabled = true; else f_xMacEnabled = true;
                     return t;
                 }
             }
@@ -3875,10 +3869,9 @@ namespace DaldeTia.Com
             status = 0;
             reponse = "";
 
-            string st = commande;
             string c;
             char[] trim = { ' ', '\x09' };
-            c = st.Trim(trim);
+            c = commande.Trim(trim);
 
             p.typeReadParam = 0;
             p.rep = "";
@@ -5140,7 +5133,6 @@ namespace DaldeTia.Com
             int val2;
             int val3;
             int val4;
-            char[] c;
 
             switch (p.typeReadParam)
             {
@@ -5194,8 +5186,7 @@ namespace DaldeTia.Com
                     cc[1] = (char)val2;
                     cc[2] = (char)val3;
                     cc[3] = (char)val4;
-                    c = cc;
-                    p.rep1 = new string(c);
+                    p.rep1 = new string(cc);
                     if (p.rep2 == null) p.rep2 = p.rep1;
                     else
                     {
@@ -5494,8 +5485,7 @@ namespace DaldeTia.Com
                         // unchanged.
                         if (cmdArg1[0] != '#') return (false);
                         cmdArg1 = cmdArg1.Substring(1);
-                        string cmdAnalyse2 = cmdArg1;
-                        switch (cmdAnalyse2)
+                        switch (cmdArg1)
                         {
                             case "POS":
 
