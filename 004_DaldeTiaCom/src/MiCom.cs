@@ -2839,7 +2839,6 @@ namespace DaldeTia.Com
             int retour = 0;
             int pathClass;
             bool exec;
-            int adr;
             int adrBase;
             int adresseModule = 0;
             string reponse = "";
@@ -2856,7 +2855,6 @@ namespace DaldeTia.Com
             // Path class: 0 none or unknown, 1 COMn, 2 COM, 3 CANn, 4 CAN, 5 USB, 6 ETH. Generic
             // classes match pipes on the first three characters; named ones need an exact path.
             pathClass = Ges_Tri_Path(config.path);
-            adr = 0;
             foreach (pipeClass pipe in listPipes)
             {
                 exec = false;
@@ -2947,7 +2945,6 @@ namespace DaldeTia.Com
                         return 0x03EB;
                     }
                 }
-                adr++;
             }
             return -1;
         }
