@@ -4845,10 +4845,10 @@ namespace DaldeTia.Com
                         p.rep = p.rep1.Substring(0, 2) + p.reqDmac + GesVar(p.reqDmac, val1);
                         return (true);
                     }
-                    string val5;
-                    if (p.fConv) val5 = "ep ";
-                    else val5 = "EP ";
-                    p.rep = p.rep1.Substring(0, 2) + val5 + val1.ToString();
+                    string replyCode;
+                    if (p.fConv) replyCode = "ep ";
+                    else replyCode = "EP ";
+                    p.rep = p.rep1.Substring(0, 2) + replyCode + val1.ToString();
                     return (true);
 
                 case '1':
@@ -4865,15 +4865,15 @@ namespace DaldeTia.Com
                         p.rep = p.rep1.Substring(0, 2) + p.reqDmac + GesVar(p.reqDmac, val1);
                         return (true);
                     }
-                    if (p.fConv) val5 = "ex ";
-                    else val5 = "EX ";
-                    p.rep = p.rep1.Substring(0, 2) + val5 + p.rep1.Substring(3, 8);
+                    if (p.fConv) replyCode = "ex ";
+                    else replyCode = "EX ";
+                    p.rep = p.rep1.Substring(0, 2) + replyCode + p.rep1.Substring(3, 8);
                     return (true);
 
                 case '4':
-                    if (p.fConv) val5 = "ev ";
-                    else val5 = "EV ";
-                    p.rep = p.rep1.Substring(0, 2) + val5 + p.rep1.Substring(3, 8) + " " + p.rep2;
+                    if (p.fConv) replyCode = "ev ";
+                    else replyCode = "EV ";
+                    p.rep = p.rep1.Substring(0, 2) + replyCode + p.rep1.Substring(3, 8) + " " + p.rep2;
                     return (true);
 
                 case '7':
@@ -4951,9 +4951,9 @@ namespace DaldeTia.Com
                         }
                         return (false);
                     }
-                    if (p.fConv) val5 = "ea ";
-                    else val5 = "EA ";
-                    p.rep = p.rep1.Substring(0, 2) + val5 + p.rep1.Substring(3, 8);
+                    if (p.fConv) replyCode = "ea ";
+                    else replyCode = "EA ";
+                    p.rep = p.rep1.Substring(0, 2) + replyCode + p.rep1.Substring(3, 8);
                     return (true);
 
                 case 'B':
@@ -4965,9 +4965,9 @@ namespace DaldeTia.Com
                     {
                         return (false);
                     }
-                    if (p.fConv) val5 = "ef ";
-                    else val5 = "EF ";
-                    p.rep = p.rep1.Substring(0, 2) + val5 + val1.ToString();
+                    if (p.fConv) replyCode = "ef ";
+                    else replyCode = "EF ";
+                    p.rep = p.rep1.Substring(0, 2) + replyCode + val1.ToString();
                     return (true);
 
                 default:
