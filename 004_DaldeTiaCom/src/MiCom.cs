@@ -4745,22 +4745,22 @@ namespace DaldeTia.Com
                             // (and on MAC34 on to 0x2A00) until the last address; then a final
                             // 0x24 frame is sent.
                             case 'V':
-                                bool type = false;
+                                bool readNextWord = false;
                                 if (p.typeReadParam == N_READ_EEPROM2 && p.adrReadParam != 0x2A3C)
                                 {
                                     p.adrReadParam += 4;
-                                    type = true;
+                                    readNextWord = true;
                                 }
                                 if (p.typeReadParam == N_READ_EEPROM1)
                                 {
                                     if (p.adrReadParam != 0x293C)
                                     {
                                         p.adrReadParam += 4;
-                                        type = true;
+                                        readNextWord = true;
                                     }
                                     else if (p.typeMac == TYPE_MAC34)
                                     {
-                                        type = true;
+                                        readNextWord = true;
                                         p.typeReadParam = N_READ_EEPROM2;
                                         p.adrReadParam = 0x2A00;
                                     }
@@ -4768,10 +4768,10 @@ namespace DaldeTia.Com
                                 if (p.typeReadParam == 0)
                                 {
                                     p.typeReadParam = N_READ_EEPROM1;
-                                    type = true;
+                                    readNextWord = true;
                                     p.adrReadParam = 0x2900;
                                 }
-                                if (type)
+                                if (readNextWord)
                                 {
                                     p.cde1 = addrMod.ToString("X2") + p.adrReadParam.ToString("X4") + "00000000";
                                     break;
@@ -5454,23 +5454,23 @@ namespace DaldeTia.Com
                     }
                     if (p.cdeDmac != "A" && p.cdeDmac != "AD") break;
 
-                    string cde2;
+                    string resultFormat;
                     try
                     {
-                        cde2 = "";
+                        resultFormat = "";
                         cmdArg1 = p.argDmac;
                         char cteCar = cmdArg1[0];
                         switch (cteCar)
                         {
                             // argument de cde en binaire
                             case 'B':
-                                cde2 = "b";
+                                resultFormat = "b";
                                 cmdArg1 = cmdArg1.Substring(1);
                                 break;
 
                             // argument de cde en hexa
                             case 'H':
-                                cde2 = "h";
+                                resultFormat = "h";
                                 cmdArg1 = cmdArg1.Substring(1);
                                 break;
                             default:
@@ -5488,77 +5488,77 @@ namespace DaldeTia.Com
 
                             case "POSITION":
                                 p.cde = "qp";
-                                p.reqDmac = "#POS=" + cde2;
+                                p.reqDmac = "#POS=" + resultFormat;
                                 return (true);
                             case "STA":
 
                             case "STATUS":
                                 p.cde = "qx";
-                                p.reqDmac = "#STA=" + cde2;
+                                p.reqDmac = "#STA=" + resultFormat;
                                 return (true);
                             case "LSP":
 
                             case "LOW_SPEED":
                                 p.cde = "ql";
-                                p.reqDmac = "#LSP=" + cde2;
+                                p.reqDmac = "#LSP=" + resultFormat;
                                 return (true);
                             case "HSP":
 
                             case "HIGH_SPEED":
                                 p.cde = "ql";
-                                p.reqDmac = "#HSP=" + cde2;
+                                p.reqDmac = "#HSP=" + resultFormat;
                                 return (true);
                             case "ATI":
 
                             case "ACCEL_TIME":
                                 p.cde = "ql";
-                                p.reqDmac = "#ATI=" + cde2;
+                                p.reqDmac = "#ATI=" + resultFormat;
                                 return (true);
                             case "TRA":
 
                             case "TORQUE_RATIO":
                                 p.cde = "ql";
-                                p.reqDmac = "#TRA=" + cde2;
+                                p.reqDmac = "#TRA=" + resultFormat;
                                 return (true);
                             case "PEN":
 
                             case "POSITIVE_END":
                                 p.cde = "qb";
-                                p.reqDmac = "#PEN=" + cde2;
+                                p.reqDmac = "#PEN=" + resultFormat;
                                 return (true);
                             case "NEN":
 
                             case "NEGATIVE_END":
                                 p.cde = "qb";
-                                p.reqDmac = "#NEN=" + cde2;
+                                p.reqDmac = "#NEN=" + resultFormat;
                                 return (true);
                             case "INP":
 
                             case "INPUT":
                                 p.cde = "qa";
-                                p.reqDmac = "#INP=" + cde2;
+                                p.reqDmac = "#INP=" + resultFormat;
                                 return (true);
                             case "OUT":
 
                             case "OUTPUT":
                                 p.cde = "qa";
-                                p.reqDmac = "#OUT=" + cde2;
+                                p.reqDmac = "#OUT=" + resultFormat;
                                 return (true);
 
                             case "SVO":
                             case "SUPPLY_VOLTAGE":
                                 p.cde = "qa";
-                                p.reqDmac = "#SVO=" + cde2;
+                                p.reqDmac = "#SVO=" + resultFormat;
                                 return (true);
                             case "CTE":
                             case "CPU_TEMPERATURE":
                                 p.cde = "qa";
-                                p.reqDmac = "#CTE=" + cde2;
+                                p.reqDmac = "#CTE=" + resultFormat;
                                 return (true);
                             case "TEM":
                             case "TEMPERATURE":
                                 p.cde = "qa";
-                                p.reqDmac = "#TEM=" + cde2;
+                                p.reqDmac = "#TEM=" + resultFormat;
                                 return (true);
                         }
                         return (true);
