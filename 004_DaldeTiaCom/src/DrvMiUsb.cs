@@ -426,9 +426,9 @@ namespace DaldeTia.Com
 								if (fStatus == false) 
 								{	
 									lastError = Marshal.GetLastWin32Error ();
-									// 997 is ERROR_IO_PENDING, and the write then gets ten seconds
+									// On ERROR_IO_PENDING the write then gets ten seconds
 									// to finish.
-									if (lastError == 997)
+									if (lastError == FileIO.ERROR_IO_PENDING)
 									{
 										// get status of Task
 										eventStatus = FileIO.WaitForSingleObject (hIn, 10000);
@@ -467,7 +467,7 @@ namespace DaldeTia.Com
 									else
 									{
 										rC = 0x64;
-										if (lastError == 1167)
+										if (lastError == FileIO.ERROR_DEVICE_NOT_CONNECTED)
 										{
 											rC = 0x5A;
 											// ERROR_DEVICE_NOT_CONNECTED
@@ -518,7 +518,7 @@ namespace DaldeTia.Com
 								if (fStatus == false) 
 								{
 									lastError = Marshal.GetLastWin32Error ();
-									if (lastError == 997)
+									if (lastError == FileIO.ERROR_IO_PENDING)
 									{
 										// Wait
 										// get status of Task
@@ -559,7 +559,7 @@ namespace DaldeTia.Com
 									{
 										fStatus = false;
 										if (rC == 0) { rC = 0xC8; }
-										if (lastError == 1167) { rC = 0x5A; }
+										if (lastError == FileIO.ERROR_DEVICE_NOT_CONNECTED) { rC = 0x5A; }
 									}
 								}
 								// Process result of an immediate return 
@@ -728,7 +728,7 @@ namespace DaldeTia.Com
 								if (fStatus == false) 
 								{	
 									lastError = Marshal.GetLastWin32Error ();
-									if (lastError == 997)
+									if (lastError == FileIO.ERROR_IO_PENDING)
 									{
 										// get status of Task
 										eventStatus = FileIO.WaitForSingleObject (hIn, 10000);
@@ -767,7 +767,7 @@ namespace DaldeTia.Com
 									else
 									{
 										rC = 0x64;
-										if (lastError == 1167)
+										if (lastError == FileIO.ERROR_DEVICE_NOT_CONNECTED)
 										{
 											rC = 0x5A;
 											// ERROR_DEVICE_NOT_CONNECTED
@@ -813,7 +813,7 @@ namespace DaldeTia.Com
 								if (fStatus == false) 
 								{
 									lastError = Marshal.GetLastWin32Error ();
-									if (lastError == 997)
+									if (lastError == FileIO.ERROR_IO_PENDING)
 									{
 										// Wait
 										// get status of Task
@@ -852,7 +852,7 @@ namespace DaldeTia.Com
 									{
 										fStatus = false;
 										if (rC == 0) { rC = 0xC8; }
-										if (lastError == 1167) { rC = 0x5A; }
+										if (lastError == FileIO.ERROR_DEVICE_NOT_CONNECTED) { rC = 0x5A; }
 									}
 								}
 								// Process result of an immediate return 
