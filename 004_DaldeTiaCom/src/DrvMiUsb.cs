@@ -277,8 +277,8 @@ namespace DaldeTia.Com
 		}
 
 		/// <summary>
-		/// Sends one upper-cased command and collects the reply. Returns 0 on success, 0x22 for an
-		/// empty command, 0x20 or 0x1F for an unusable handle, 0x21 for a frame too long, and other
+		/// Sends one upper-cased command and collects the reply. Returns 0 on success, MESSAGE_EMPTY for an
+		/// empty command, ON_HANDLE or NOT_OPENED for an unusable handle, MESSAGE_TO_LONG for a frame too long, and other
 		/// codes for write, read or reply errors. The status byte of the XON protocol goes to
 		/// status.
 		/// </summary>
@@ -319,14 +319,14 @@ namespace DaldeTia.Com
 
 			if (commande == null || commande == "")
 			{
-				return 0x22;
+				return Defaut.MESSAGE_EMPTY;
 			}
 
 			p = hCom & 0xFFFF;
 			p--; // p est le numero pour le vecteur IN, OUT
 			if (p < 0)
 			{
-				return 0x20;
+				return Defaut.ON_HANDLE;
 			}
 
 			hPipe = null;
@@ -334,7 +334,7 @@ namespace DaldeTia.Com
 			// rechercher la structure correspondant a hCom
 			foreach (pipeClass PipeTemp in listPipes)
 			{
-				// A match with a null handle leaves hPipe null, which becomes 0x1F at fin.
+				// A match with a null handle leaves hPipe null, which becomes NOT_OPENED at fin.
 				if (PipeTemp.hCom == p)
 				{
 					hPipe = PipeTemp.hidHandle;
@@ -393,7 +393,7 @@ namespace DaldeTia.Com
 								if (commande.Length > HID_REPORT_BUFFER_SIZE - 1)
 								{
 									// Message trop long
-									rC = 0x21;
+									rC = Defaut.MESSAGE_TO_LONG;
 									goto fin;
 								}
 								// soit 63 caracteres transmis au maximum
@@ -413,7 +413,7 @@ namespace DaldeTia.Com
 								FileIO.CancelIo (hPipe);
 								NbByteWrite = 0;
 								// The whole report is always written, and a short write gives
-								// 0x7A.
+								// ON_EMISS_2.
 								NbByteToWrite = HID_REPORT_BUFFER_SIZE;
 								fStatus = FileIO.WriteFile (
 									hPipe,
@@ -448,28 +448,28 @@ namespace DaldeTia.Com
 												}
 												else
 												{
-													rC = 0x78;
+													rC = Defaut.ON_EMISS;
 												}
 												break;
 
 											case FileIO.WAIT_TIMEOUT:
 												// cancel i/o
 												fStatus = false;
-												rC = 0x65;
+												rC = Defaut.TO_EMISS;
 												break;
 
 											default:
 												fStatus = false;
-												rC = 0x79;
+												rC = Defaut.ON_EMISS_1;
 												break;
 										}
 									}
 									else
 									{
-										rC = 0x64;
+										rC = Defaut.EMISS_IMPOSSIBLE;
 										if (lastError == FileIO.ERROR_DEVICE_NOT_CONNECTED)
 										{
-											rC = 0x5A;
+											rC = Defaut.DEVICE_DISCONNECTED;
 											// ERROR_DEVICE_NOT_CONNECTED
 										}
 									}
@@ -477,7 +477,7 @@ namespace DaldeTia.Com
 								if (fStatus && NbByteToWrite != NbByteWrite)
 								{
 									fStatus = false;
-									rC = 0x7A;
+									rC = Defaut.ON_EMISS_2;
 								}
 							}
 							
@@ -514,7 +514,7 @@ namespace DaldeTia.Com
 
 								// Only the first error code is kept and later failures don't
 								// overwrite it, except a disconnected device, which always gives
-								// 0x5A.
+								// DEVICE_DISCONNECTED.
 								if (fStatus == false) 
 								{
 									lastError = Marshal.GetLastWin32Error ();
@@ -536,37 +536,37 @@ namespace DaldeTia.Com
 													fStatus = true;
 													break;
 												}
-												if (rC == 0) { rC = 0xDC; }
+												if (rC == 0) { rC = Defaut.ON_REC; }
 												break;
 
 											case FileIO.WAIT_TIMEOUT:
 												fStatus = false;
 												if (rC == 0)
 												{
-													rC = 0xCB;
-													// A timeout before any acknowledgement gives 0xC9;
-													// after one it gives 0xCB.
-													if (p == 0) { rC = 0xC9; }
+													rC = Defaut.TO_REC;
+													// A timeout before any acknowledgement gives TO_REC_ACK;
+													// after one it gives TO_REC.
+													if (p == 0) { rC = Defaut.TO_REC_ACK; }
 												}
 												break;
 											default:
 												fStatus = false;
-												if (rC == 0) { rC = 0xDD; }
+												if (rC == 0) { rC = Defaut.ON_REC_1; }
 												break;
 										}
 									}
 									else
 									{
 										fStatus = false;
-										if (rC == 0) { rC = 0xC8; }
-										if (lastError == FileIO.ERROR_DEVICE_NOT_CONNECTED) { rC = 0x5A; }
+										if (rC == 0) { rC = Defaut.REC_IMPOSSIBLE; }
+										if (lastError == FileIO.ERROR_DEVICE_NOT_CONNECTED) { rC = Defaut.DEVICE_DISCONNECTED; }
 									}
 								}
 								// Process result of an immediate return 
 								if (fStatus && NbByteToRead != L)
 								{
 									fStatus = false;
-									if (rC == 0) { rC = 0xDE; }
+									if (rC == 0) { rC = Defaut.ON_REC_2; }
 								}
 								if (fStatus == false)
 								{
@@ -597,9 +597,9 @@ namespace DaldeTia.Com
 											}
 											if (c == NAK)
 											{
-												// NAK records 0xD5, but reading goes on until the
+												// NAK records ON_REC_NAK, but reading goes on until the
 												// closing XON.
-												rC = 0xD5;
+												rC = Defaut.ON_REC_NAK;
 												p = 1;
 											}
 											if (c == XOFF)
@@ -629,9 +629,9 @@ namespace DaldeTia.Com
 												p = 2;
 												continue;
 											}
-											// Any other byte here is recorded as 0xD3, and if it
+											// Any other byte here is recorded as ON_REC_XOFF, and if it
 											// is XON the exchange ends at once.
-											rC = 0xD3; // Etait un char><XOFF semble etre une erreur (semble un defaut de fonctionnement)
+											rC = Defaut.ON_REC_XOFF; // Etait un char><XOFF semble etre une erreur (semble un defaut de fonctionnement)
 											p = 2;
 											if (c != XON)
 											{
@@ -649,7 +649,7 @@ namespace DaldeTia.Com
 											}
 											if (c == XERR)
 											{
-												if (rC == 0) { rC = 0xD4; }
+												if (rC == 0) { rC = Defaut.ON_REC_XERR; }
 												fLireMore = false;
 												continue;
 											}
@@ -664,12 +664,12 @@ namespace DaldeTia.Com
 											if (c == XON)
 											{
 												// XON inside the data means no ETX came first.
-												rC = 0xD6;
+												rC = Defaut.ON_REC_ETX;
 												fLireMore = false;
 											}
 											else if (c == XERR)
 											{
-												if (rC == 0) { rC = 0xD4; }
+												if (rC == 0) { rC = Defaut.ON_REC_XERR; }
 												fLireMore = false;
 											}
 											else if (c == ETX)
@@ -701,7 +701,7 @@ namespace DaldeTia.Com
 								if (commande.Length > HID_REPORT_BUFFER_SIZE - 1)
 								{
 									// Message trop long
-									rC = 0x21;
+									rC = Defaut.MESSAGE_TO_LONG;
 									goto fin;
 								}
 								// soit 63 caracteres transmis au maximum
@@ -748,28 +748,28 @@ namespace DaldeTia.Com
 												}
 												else
 												{
-													rC = 0x78;
+													rC = Defaut.ON_EMISS;
 												}
 												break;
 
 											case FileIO.WAIT_TIMEOUT:
 												// cancel i/o
 												fStatus = false;
-												rC = 0x65;
+												rC = Defaut.TO_EMISS;
 												break;
 
 											default:
 												fStatus = false;
-												rC = 0x79;
+												rC = Defaut.ON_EMISS_1;
 												break;
 										}
 									}
 									else
 									{
-										rC = 0x64;
+										rC = Defaut.EMISS_IMPOSSIBLE;
 										if (lastError == FileIO.ERROR_DEVICE_NOT_CONNECTED)
 										{
-											rC = 0x5A;
+											rC = Defaut.DEVICE_DISCONNECTED;
 											// ERROR_DEVICE_NOT_CONNECTED
 										}
 									}
@@ -777,7 +777,7 @@ namespace DaldeTia.Com
 								if (fStatus && NbByteToWrite != NbByteWrite)
 								{
 									fStatus = false;
-									rC = 0x7A;
+									rC = Defaut.ON_EMISS_2;
 								}
 							}
 							
@@ -831,35 +831,35 @@ namespace DaldeTia.Com
 													fStatus = true;
 													break;
 												}
-												if (rC == 0) { rC = 0xDC; }
+												if (rC == 0) { rC = Defaut.ON_REC; }
 												break;
 
 											case FileIO.WAIT_TIMEOUT:
 												fStatus = false;
 												if (rC == 0)
 												{
-													rC = 0xCB;
-													if (p == 0) { rC = 0xC9; }
+													rC = Defaut.TO_REC;
+													if (p == 0) { rC = Defaut.TO_REC_ACK; }
 												}
 												break;
 											default:
 												fStatus = false;
-												if (rC == 0) { rC = 0xDD; }
+												if (rC == 0) { rC = Defaut.ON_REC_1; }
 												break;
 										}
 									}
 									else
 									{
 										fStatus = false;
-										if (rC == 0) { rC = 0xC8; }
-										if (lastError == FileIO.ERROR_DEVICE_NOT_CONNECTED) { rC = 0x5A; }
+										if (rC == 0) { rC = Defaut.REC_IMPOSSIBLE; }
+										if (lastError == FileIO.ERROR_DEVICE_NOT_CONNECTED) { rC = Defaut.DEVICE_DISCONNECTED; }
 									}
 								}
 								// Process result of an immediate return 
 								if (fStatus && NbByteToRead != L)
 								{
 									fStatus = false;
-									if (rC == 0) { rC = 0xDE; }
+									if (rC == 0) { rC = Defaut.ON_REC_2; }
 								}
 								if (fStatus == false)
 								{
@@ -918,15 +918,15 @@ namespace DaldeTia.Com
 											{
 												p = 3;
 												// A CR followed by neither LF nor the prompt is
-												// recorded as 0xD2, and the prompt is still awaited.
-												rC = 0xD2;
+												// recorded as ON_REC_ACK, and the prompt is still awaited.
+												rC = Defaut.ON_REC_ACK;
 											}
 											break;
 										case 4:
-											// After ':' the result is 0xD2 unless the next
-											// character is '!' (0xD4) or '?' (0xD5). A prompt
-											// there ends the exchange with 0xD2.
-											rC = 0xD2;
+											// After ':' the result is ON_REC_ACK unless the next
+											// character is '!' (ON_REC_XERR) or '?' (ON_REC_NAK). A prompt
+											// there ends the exchange with ON_REC_ACK.
+											rC = Defaut.ON_REC_ACK;
 											if (c == PROMPT)
 											{
 												fLireMore = false;
@@ -935,12 +935,12 @@ namespace DaldeTia.Com
 											p = 3;
 											if (c == EXCLAMATION)
 											{
-												rC = 0xD4;
+												rC = Defaut.ON_REC_XERR;
 												fLireMore = false;
 											}
 											else if (c == INTERROGATION)
 											{
-												rC = 0xD5;
+												rC = Defaut.ON_REC_NAK;
 												fLireMore = false;
 											}
 											break;
@@ -970,12 +970,12 @@ namespace DaldeTia.Com
 											}
 											else if (c == EXCLAMATION)
 											{
-												rC = 0xD4;
+												rC = Defaut.ON_REC_XERR;
 												fLireMore = false;
 											}
 											else if (c == INTERROGATION)
 											{
-												rC = 0xD5;
+												rC = Defaut.ON_REC_NAK;
 												fLireMore = false;
 											}
 											else // Sinon on continue le chargement du buffer
@@ -999,12 +999,12 @@ namespace DaldeTia.Com
 					}
 				}
 			}
-			// A missing handle returns 0x1F here before anything is released, since nothing was
+			// A missing handle returns NOT_OPENED here before anything is released, since nothing was
 			// allocated for it.
 			fin:
 			if (hPipe == null)
 			{
-				return 0x1F;
+				return Defaut.NOT_OPENED;
 			}
 
 			// Pending reads are cancelled, and their end awaited, before the buffer and
@@ -1043,7 +1043,7 @@ namespace DaldeTia.Com
 			if (reponse.Length < 5)
 			{
 				reponse = "";
-				return 0xE6; // Foramt de la reponse est suspect
+				return Defaut.ON_REC_LONG; // Foramt de la reponse est suspect
 			}
 
 			int L1, CheckSum1, CheckSum2;
@@ -1057,7 +1057,7 @@ namespace DaldeTia.Com
 			catch
 			{
 				reponse = "";
-				return 0xE6; 
+				return Defaut.ON_REC_LONG; 
 			}
 			reponse = reponse.Substring (3);
 			// The decimal length must equal the body length. For example, "002OK9A" has length 2
@@ -1065,7 +1065,7 @@ namespace DaldeTia.Com
 			if (L1 != (reponse.Length - 2))
 			{
 				reponse = "";
-				return 0xE6; // Echec, le format de reponse est suspect
+				return Defaut.ON_REC_LONG; // Echec, le format de reponse est suspect
 			}
 
 			try
@@ -1075,7 +1075,7 @@ namespace DaldeTia.Com
 			catch
 			{
 				reponse = "";
-				return 0xE7; 
+				return Defaut.ON_REC_CHKS; 
 			}
 			reponse = reponse.Substring (0, reponse.Length - 2);
 			
@@ -1089,7 +1089,7 @@ namespace DaldeTia.Com
 			if (CheckSum2 != CheckSum1)
 			{
 				reponse = "";
-				return 0xE7; // Echec, le checksum est errone
+				return Defaut.ON_REC_CHKS; // Echec, le checksum est errone
 			}
 
 			// rC is 0 here.
@@ -1133,7 +1133,7 @@ namespace DaldeTia.Com
 		}
 
 		/// <summary>
-		/// After this, every earlier handle gives 0x1F from Dialogue.
+		/// After this, every earlier handle gives NOT_OPENED from Dialogue.
 		/// </summary>
 		public int CloseAll ()
 		{
