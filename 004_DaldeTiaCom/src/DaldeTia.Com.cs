@@ -380,14 +380,14 @@ namespace DaldeTia.Com
 			status=0;
 
 			// test parametres
-			if(commande==null || commande=="")return 34;
+			if(commande==null || commande=="")return Defaut.MESSAGE_EMPTY;
 
 			// recherche Handle Com
 			k=(hCom & 0xffff);
 			k--;
-			// An empty slot index returns 32 (the BLANC value), different from 31 for an unknown
-			// handle and 90 for a dead link.
-			if(k<0)return BLANC;
+			// An empty slot index returns ON_HANDLE, different from NOT_OPENED for an unknown
+			// handle and DEVICE_DISCONNECTED for a dead link.
+			if(k<0)return Defaut.ON_HANDLE;
 			foreach(pipeClass p in listPipes)
 				if(p.hCom==k)
 				{
@@ -396,13 +396,13 @@ namespace DaldeTia.Com
 					protocole=p.protocoleCom;
 					break;
 				}
-			if(pipe==null)return 31;
-			if(tcp==null)return 90;
+			if(pipe==null)return Defaut.NOT_OPENED;
+			if(tcp==null)return Defaut.DEVICE_DISCONNECTED;
 			if(tcp.Connected==false)
 			{
 				tcp.Close();
 				pipe.tcp=null;
-				return 90;
+				return Defaut.DEVICE_DISCONNECTED;
 			}
 			NetworkStream ns;
 			try
@@ -413,7 +413,7 @@ namespace DaldeTia.Com
 			{
 				tcp.Close();
 				pipe.tcp=null;
-				return 90;
+				return Defaut.DEVICE_DISCONNECTED;
 			}
 			ASCIIEncoding asen = new ASCIIEncoding();
 			string ss=commande.ToUpper();
@@ -447,7 +447,7 @@ namespace DaldeTia.Com
 					{
 						tcp.Close();
 						pipe.tcp=null;
-						return 90;
+						return Defaut.DEVICE_DISCONNECTED;
 					}
 					k=0;
 					l=0;
@@ -482,22 +482,22 @@ namespace DaldeTia.Com
 						{
 							if(l==0)
 							{
-								l=203;				// aucune reponse
-								if(phase==0)l=201;	// pas de confirmation
+								l=Defaut.TO_REC;				// aucune reponse
+								if(phase==0)l=Defaut.TO_REC_ACK;	// pas de confirmation
 							}
 							break;
 						}
 						// No byte arrived within the wait. An error code already set is kept;
-						// otherwise 201 means nothing was confirmed (still in phase 0) and 203
+						// otherwise TO_REC_ACK means nothing was confirmed (still in phase 0) and TO_REC
 						// means it was confirmed but the reply stopped.
 						if(i==0)
 						{
 							// chien de garde
 							// on ne recoit plus de donnees le xon n'est jamais arrive, ni le caractere stx
 							if(l!=0)break;
-							l=203;				// aucune reponse
+							l=Defaut.TO_REC;				// aucune reponse
 							if(phase!=0)break;
-							l=201;				// pas de confirmation
+							l=Defaut.TO_REC_ACK;				// pas de confirmation
 							break;
 						}
 						// traiter l'octet recu
@@ -507,7 +507,7 @@ namespace DaldeTia.Com
 							// en attente confirmation
 							case 0:
 								if(b==ACK) phase=1;	// confirmation
-								if(b==NAK) {l=213; phase=1;}
+								if(b==NAK) {l=Defaut.ON_REC_NAK; phase=1;}
 								if(b==XOFF)phase=2;	// mode reponse direct
 								// code erreur
 								if(b>0x7f) {status=b;phase=2;}
@@ -525,7 +525,7 @@ namespace DaldeTia.Com
 									}
 									else
 									{
-										l=211;	// lack stx attendu, mais pas xon 
+										l=Defaut.ON_REC_XOFF;	// lack stx attendu, mais pas xon 
 										phase=2;
 										if(b==XON)continu=false;	// fin mauvaise sans stx
 									}
@@ -536,7 +536,7 @@ namespace DaldeTia.Com
 								if(b==XON)continu=false;
 								else if(b==XERR)
 								{
-									if(l==0)l=212;
+									if(l==0)l=Defaut.ON_REC_XERR;
 									continu=false;
 								}
 								else if(l==0 && b==STX) phase=3;
@@ -546,7 +546,7 @@ namespace DaldeTia.Com
 								if(b==XON)continu=false;
 								else if(b==XERR) 
 								{
-									if(l==0)l=212;
+									if(l==0)l=Defaut.ON_REC_XERR;
 									continu=false;
 								}
 								else if(l==0)
@@ -575,7 +575,7 @@ namespace DaldeTia.Com
 					{
 						tcp.Close();
 						pipe.tcp=null;
-						return 90;
+						return Defaut.DEVICE_DISCONNECTED;
 					}
 					k=0;
 					l=0;
@@ -608,8 +608,8 @@ namespace DaldeTia.Com
 						{
 							if(l==0)
 							{
-								l=203;				// aucune reponse
-								if(phase==0)l=201;	// pas de confirmation
+								l=Defaut.TO_REC;				// aucune reponse
+								if(phase==0)l=Defaut.TO_REC_ACK;	// pas de confirmation
 							}
 							break;
 						}
@@ -618,9 +618,9 @@ namespace DaldeTia.Com
 							// chien de garde
 							// on ne recoit plus de donnees le xon n'est jamais arrive, ni le caractere stx
 							if(l!=0)break;
-							l=203;				// aucune reponse
+							l=Defaut.TO_REC;				// aucune reponse
 							if(phase!=0)break;
-							l=201;				// pas de confirmation
+							l=Defaut.TO_REC_ACK;				// pas de confirmation
 							break;
 						}
 						// traiter l'octet recu
@@ -645,19 +645,19 @@ namespace DaldeTia.Com
 								else
 								{
 									phase=3;
-									l=210;	// recu pas LF
+									l=Defaut.ON_REC_ACK;	// recu pas LF
 								}
 								break;
-							// After ':' any byte sets 210 by default. '!' and '?' refine it to 212
-							// or 213 and stop at once, while '>' stops with 210.
+							// After ':' any byte sets ON_REC_ACK by default. '!' and '?' refine it to ON_REC_XERR
+							// or ON_REC_NAK and stop at once, while '>' stops with ON_REC_ACK.
 							case 4:			// erreurs
-								l=210;
+								l=Defaut.ON_REC_ACK;
 								if(b==PROMPT) continu=false;
 								else
 								{
 									phase=3;
-									if(b==EXCLAMATION) { l=212; continu=false; }  // erreur 
-									else if(b==INTERROGATION)  {l=213;continu=false;}  // erreur 
+									if(b==EXCLAMATION) { l=Defaut.ON_REC_XERR; continu=false; }  // erreur 
+									else if(b==INTERROGATION)  {l=Defaut.ON_REC_NAK;continu=false;}  // erreur 
 								}
 								break;
 							// En attente non >
@@ -669,8 +669,8 @@ namespace DaldeTia.Com
 								else if(b==LF)phase=3;	// mode reponse direct  LF
 								else if(b==DEUXPOINTS)phase=4;	// erreur DEUXPOINTS
 								else if(b==PROMPT)continu=false;
-								else if(b==EXCLAMATION) { l=212; continu=false; }  // erreur 
-								else if(b==INTERROGATION)  {l=213;continu=false;}  // erreur 
+								else if(b==EXCLAMATION) { l=Defaut.ON_REC_XERR; continu=false; }  // erreur 
+								else if(b==INTERROGATION)  {l=Defaut.ON_REC_NAK;continu=false;}  // erreur 
 								else if(k<rxb.Length && b>0x1f && b<0x7f)rxb[k++]=b; // cumul reponse si digit valide
 								break;
 						}
@@ -682,14 +682,14 @@ namespace DaldeTia.Com
 			elapsedSpan=dt4.Subtract(ddt1);
 
 			// A missing confirmation may mean the link is gone. A UDP probe to the device decides
-			// whether the pipe is dropped and 90 is returned instead of 201.
-			if(l==201)
+			// whether the pipe is dropped and DEVICE_DISCONNECTED is returned instead of TO_REC_ACK.
+			if(l==Defaut.TO_REC_ACK)
 			{
 				if(TestConnexion(pipe)==false)
 				{
 					tcp.Close();
 					pipe.tcp=null;
-					l=90;
+					l=Defaut.DEVICE_DISCONNECTED;
 				}
 			}
 			// erreur driver
@@ -699,7 +699,7 @@ namespace DaldeTia.Com
 			{
 				tcp.Close();
 				pipe.tcp=null;
-				return 90;
+				return Defaut.DEVICE_DISCONNECTED;
 			}
 
 			// lire reponse
@@ -708,29 +708,29 @@ namespace DaldeTia.Com
 			if(protocole==PROTOCOLE_CONSOLE)return 0;
 
 			// verif longueur
-			if(reponse.Length<5) {reponse="";return 230;}
+			if(reponse.Length<5) {reponse="";return Defaut.ON_REC_LONG;}
 			i=0;
 			j=0;
 			try
 			{
 				i=int.Parse(reponse.Substring(0,3));
 			}
-			catch {reponse="";return 230;}
+			catch {reponse="";return Defaut.ON_REC_LONG;}
 			reponse=reponse.Substring(3);
-			if(i!=(reponse.Length-2)) {reponse="";return 230;}
+			if(i!=(reponse.Length-2)) {reponse="";return Defaut.ON_REC_LONG;}
 
 			// verif checksum
 			try
 			{
 				j=int.Parse(reponse.Substring(reponse.Length-2,2),System.Globalization.NumberStyles.AllowHexSpecifier);
 			}
-			catch {reponse="";return 231;}
+			catch {reponse="";return Defaut.ON_REC_CHKS;}
 			reponse=reponse.Substring(0,reponse.Length-2);
 			k=0;
 			for(i=0;i<reponse.Length;i++)
 				k+=reponse[i];
 			k &= 0xff;
-			if(k!=j) { reponse="";return 231;}
+			if(k!=j) { reponse="";return Defaut.ON_REC_CHKS;}
 			return 0;
 		}
 
