@@ -199,11 +199,11 @@ namespace DaldeTia.Com
 				
 				for(i=0;i<4;i++)
 				{
-					 int sub41=int.Parse(sArray[i]);
-					if(sub41<0 || sub41>255)return false;
+					 int octet=int.Parse(sArray[i]);
+					if(octet<0 || octet>255)return false;
 				}
-				int sub42=int.Parse(sArray[4]);
-				if(sub42!=10001)return false;
+				int port=int.Parse(sArray[4]);
+				if(port!=10001)return false;
 				return true;
 			}
 			catch
@@ -369,11 +369,11 @@ namespace DaldeTia.Com
 			byte[] rxb=new byte[256];
 			int protocole=0;
 
-			DateTime ddt3;
+			DateTime dt3;
 			DateTime dt4;
 			TimeSpan elapsedSpan;
 	
-			DateTime ddt1=DateTime.Now;
+			DateTime dt1=DateTime.Now;
 
 			// effacer donnees utilisateurs
 			reponse="";
@@ -440,7 +440,7 @@ namespace DaldeTia.Com
 					{
 						ns.Flush();
 						while(ns.DataAvailable)ns.Read(rx,0,1);
-						ddt1=DateTime.Now;
+						dt1=DateTime.Now;
 						ns.Write(tx,0,tx.Length);
 					}
 					catch
@@ -464,11 +464,11 @@ namespace DaldeTia.Com
 						// lire octet suivant
 						try
 						{
-							ddt3=DateTime.Now;
+							dt3=DateTime.Now;
 							while(ns.DataAvailable==false)
 							{
 								dt4=DateTime.Now;
-								elapsedSpan=dt4.Subtract(ddt3);
+								elapsedSpan=dt4.Subtract(dt3);
 								if(elapsedSpan.TotalMilliseconds>j)
 								{
 									status1=false;
@@ -568,7 +568,7 @@ namespace DaldeTia.Com
 					{
 						ns.Flush();
 						while(ns.DataAvailable)ns.Read(rx,0,1);
-						ddt1=DateTime.Now;
+						dt1=DateTime.Now;
 						ns.Write(tx,0,tx.Length);
 					}
 					catch
@@ -590,11 +590,11 @@ namespace DaldeTia.Com
 						// lire octet suivant
 						try
 						{
-							ddt3=DateTime.Now;
+							dt3=DateTime.Now;
 							while(ns.DataAvailable==false)
 							{
 								dt4=DateTime.Now;
-								elapsedSpan=dt4.Subtract(ddt3);
+								elapsedSpan=dt4.Subtract(dt3);
 								if(elapsedSpan.TotalMilliseconds>j)
 								{
 									status1=false;
@@ -679,7 +679,7 @@ namespace DaldeTia.Com
 			}
 
 			dt4=DateTime.Now;
-			elapsedSpan=dt4.Subtract(ddt1);
+			elapsedSpan=dt4.Subtract(dt1);
 
 			// A missing confirmation may mean the link is gone. A UDP probe to the device decides
 			// whether the pipe is dropped and DEVICE_DISCONNECTED is returned instead of TO_REC_ACK.
