@@ -296,7 +296,7 @@ namespace DaldeTia.Com
 
 		public int Open(string path, string baudrate,string protocole, string prefixe)
 		{
-			int i,j=0;
+			int i;
 
 			i=path.LastIndexOf('.');
 			if(i<=0) return -1;
@@ -345,7 +345,7 @@ namespace DaldeTia.Com
 			i++;
 			// The returned handle is the slot plus one, so 0 is never a valid handle. A failed
 			// connect returns -1.
-			return j+i;
+			return i;
 		}
 
 		//=================================
