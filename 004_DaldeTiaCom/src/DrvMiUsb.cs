@@ -273,7 +273,7 @@ namespace DaldeTia.Com
 			}
 			nComBar++;
 			// Type plus slot plus one, so a valid handle is never 0.
-			return ((int) hCom + nComBar);
+			return (hCom + nComBar);
 		}
 
 		/// <summary>
