@@ -292,7 +292,7 @@ namespace DaldeTia.Com
 			byte[] rx_buffer = new byte [256];
 			IntPtr hIn = System.IntPtr.Zero;
 			IntPtr lpInBuffer = System.IntPtr.Zero;
-			IntPtr lpInBuffer_MARSHAL_PTR = System.IntPtr.Zero;
+			IntPtr lpOverlapped = System.IntPtr.Zero;
 			NativeOverlapped rWriteIoOverlapped = new NativeOverlapped ();
 			byte[] wx_buffer = new byte [HID_REPORT_BUFFER_SIZE];
 			int eventStatus = 0;
@@ -359,9 +359,9 @@ namespace DaldeTia.Com
 					lpInBuffer = Marshal.AllocHGlobal (HID_REPORT_BUFFER_SIZE);
 					// These blocks and the event are released only at fin, so every exit after
 					// this point must go through fin.
-					lpInBuffer_MARSHAL_PTR = Marshal.AllocHGlobal (Marshal.SizeOf (rWriteIoOverlapped));
+					lpOverlapped = Marshal.AllocHGlobal (Marshal.SizeOf (rWriteIoOverlapped));
 					// Allocate memory for the OVERLAPPED structure.
-					Marshal.StructureToPtr (rWriteIoOverlapped, lpInBuffer_MARSHAL_PTR, false);
+					Marshal.StructureToPtr (rWriteIoOverlapped, lpOverlapped, false);
 					#endregion
 
 					switch (PipeTemp.protocoleCom)
@@ -420,7 +420,7 @@ namespace DaldeTia.Com
 									wx_buffer, 
 									NbByteToWrite, 
 									ref NbByteWrite, 
-									lpInBuffer_MARSHAL_PTR);
+									lpOverlapped);
 				
 								// Process result of an immediate return by "write"
 								if (fStatus == false) 
@@ -440,7 +440,7 @@ namespace DaldeTia.Com
 												fStatus = true;
 												if (FileIO.GetOverlappedResult (
 													hPipe,
-													lpInBuffer_MARSHAL_PTR, 
+													lpOverlapped, 
 													ref NbByteWrite, 
 													false))
 												{
@@ -510,7 +510,7 @@ namespace DaldeTia.Com
 									lpInBuffer,
 									NbByteToRead,
 									ref L, 
-									lpInBuffer_MARSHAL_PTR);
+									lpOverlapped);
 
 								// Only the first error code is kept and later failures don't
 								// overwrite it, except a disconnected device, which always gives
@@ -529,7 +529,7 @@ namespace DaldeTia.Com
 												// get status of i/o
 												if (FileIO.GetOverlappedResult (
 													hPipe, 
-													lpInBuffer_MARSHAL_PTR, 
+													lpOverlapped, 
 													ref L, 
 													false))
 												{
@@ -722,7 +722,7 @@ namespace DaldeTia.Com
 									wx_buffer, 
 									NbByteToWrite, 
 									ref NbByteWrite, 
-									lpInBuffer_MARSHAL_PTR);
+									lpOverlapped);
 				
 								// Process result of an immediate return by "write"
 								if (fStatus == false) 
@@ -740,7 +740,7 @@ namespace DaldeTia.Com
 												fStatus = true;
 												if (FileIO.GetOverlappedResult (
 													hPipe,
-													lpInBuffer_MARSHAL_PTR, 
+													lpOverlapped, 
 													ref NbByteWrite, 
 													false))
 												{
@@ -808,7 +808,7 @@ namespace DaldeTia.Com
 									lpInBuffer,
 									NbByteToRead,
 									ref L, 
-									lpInBuffer_MARSHAL_PTR);
+									lpOverlapped);
 
 								if (fStatus == false) 
 								{
@@ -824,7 +824,7 @@ namespace DaldeTia.Com
 												// get status of i/o
 												if (FileIO.GetOverlappedResult (
 													hPipe, 
-													lpInBuffer_MARSHAL_PTR, 
+													lpOverlapped, 
 													ref L, 
 													false))
 												{
@@ -1010,10 +1010,10 @@ namespace DaldeTia.Com
 			// Pending reads are cancelled, and their end awaited, before the buffer and
 			// OVERLAPPED memory are freed, because overlapped I/O may still write into them.
 			FileIO.CancelIo (hPipe);
-			FileIO.GetOverlappedResult (hPipe, lpInBuffer_MARSHAL_PTR, ref NbByteWrite, true);
+			FileIO.GetOverlappedResult (hPipe, lpOverlapped, ref NbByteWrite, true);
 				
 			Marshal.FreeHGlobal (lpInBuffer);
-			Marshal.FreeHGlobal (lpInBuffer_MARSHAL_PTR);
+			Marshal.FreeHGlobal (lpOverlapped);
 			FileIO.CloseHandle (hIn);
 
 			if (rC != 0)
